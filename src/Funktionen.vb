@@ -3248,7 +3248,7 @@ Public Class Funktionen
 
         Try
             Dim mainKey1 As RegistryKey
-            mainKey1 = RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, WinControl_Var_Computername).OpenSubKey(FuStrRegistryPath, False)
+            mainKey1 = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Default).OpenSubKey(FuStrRegistryPath, False)
 
             Ret = mainKey1.GetValue(FuStrRegistryValue, "")
             mainKey1.Close()
@@ -3282,7 +3282,7 @@ Public Class Funktionen
         If Not WinControl_Service_IsInstalled Then
             Try
                 Dim mainKey1 As RegistryKey
-                mainKey1 = RegistryKey.OpenRemoteBaseKey(RegistryHive.CurrentUser, WinControl_Var_Computername).OpenSubKey(FuStrRegistryPath, False)
+                mainKey1 = RegistryKey.OpenBaseKey(RegistryHive.CurrentUser, RegistryView.Default).OpenSubKey(FuStrRegistryPath, False)
 
                 Ret = mainKey1.GetValue(FuStrRegistryValue, "")
                 mainKey1.Close()
@@ -3295,7 +3295,7 @@ Public Class Funktionen
         Else
             Try
                 Dim mainKey1 As RegistryKey
-                mainKey1 = RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, WinControl_Var_Computername).OpenSubKey(FuStrRegistryPath, False)
+                mainKey1 = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Default).OpenSubKey(FuStrRegistryPath, False)
 
                 Ret = mainKey1.GetValue(FuStrRegistryValue, "")
                 mainKey1.Close()
@@ -3313,7 +3313,7 @@ Public Class Funktionen
 
         Try
             Dim mainKey1 As RegistryKey
-            mainKey1 = RegistryKey.OpenRemoteBaseKey(RegistryHive.CurrentUser, WinControl_Var_Computername).OpenSubKey(FuStrRegistryPath, False)
+            mainKey1 = RegistryKey.OpenBaseKey(RegistryHive.CurrentUser, RegistryView.Default).OpenSubKey(FuStrRegistryPath, False)
 
             Ret = mainKey1.GetValue(FuStrRegistryValue, "")
             mainKey1.Close()
@@ -3330,7 +3330,7 @@ Public Class Funktionen
 
         Try
             Dim mainKey1 As RegistryKey
-            mainKey1 = RegistryKey.OpenRemoteBaseKey(RegistryHive.Users, WinControl_Var_Computername).OpenSubKey(FuStrRegistryPath, False)
+            mainKey1 = RegistryKey.OpenBaseKey(RegistryHive.Users, RegistryView.Default).OpenSubKey(FuStrRegistryPath, False)
 
             Ret = mainKey1.GetValue(FuStrRegistryValue, "")
             mainKey1.Close()

@@ -25,10 +25,10 @@ Public Class Support
         TB_Support_Text.AppendText(vbCrLf & "GUI Registry Informationen HKEY_CURRENT_USER\Software\Beispiel Entwickler\WinControl" & vbCrLf)
         TB_Support_Text.AppendText("[code]" & vbCrLf)
         Try
-            ' Reads the current user's hive of the computer named in WinControl_Var_Computername,
-            ' read-only. If the subkey is missing, OpenSubKey returns Nothing and the loop fails
-            ' into the Catch below, which writes the error into the report.
-            Dim key As RegistryKey = RegistryKey.OpenRemoteBaseKey(RegistryHive.CurrentUser, Funktionen.WinControl_Var_Computername).OpenSubKey(Funktionen.WinControl_Const_RegistryPath, False)
+            ' Reads the current user's hive of this computer, read-only. If the subkey is missing,
+            ' OpenSubKey returns Nothing and the loop fails into the Catch below, which writes the
+            ' error into the report.
+            Dim key As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.CurrentUser, RegistryView.Default).OpenSubKey(Funktionen.WinControl_Const_RegistryPath, False)
             For Each Value As String In key.GetValueNames
                 ' The password value is matched case-insensitively and replaced by a fixed run of
                 ' asterisks, so its length is not shown either.

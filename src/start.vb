@@ -15,7 +15,10 @@ Public Class start
                 int_RunningSessionInstance = int_RunningSessionInstance + 1
             End If
             If int_RunningSessionInstance > 1 Then
+                ' Application.Exit does not end a message loop that has not started yet, as in
+                ' Load, so End ends the program.
                 Application.Exit()
+                End
                 Return
             End If
         Next p_Process
@@ -40,6 +43,7 @@ Public Class start
             Lizenzinformationen.ShowDialog()
             If Not RegistryUserReadValue("Software\SyvaNix\WinControl", "EULA") = "1" Then
                 Application.Exit()
+                End
                 Exit Sub
             End If
         End If

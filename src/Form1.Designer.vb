@@ -1,0 +1,224 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    'Das Formular überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Wird vom Windows Form-Designer benötigt.
+    Private components As System.ComponentModel.IContainer
+
+    'Hinweis: Die folgende Prozedur ist für den Windows Form-Designer erforderlich.
+    'Das Bearbeiten ist mit dem Windows Form-Designer möglich.  
+    'Das Bearbeiten mit dem Code-Editor ist nicht möglich.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Me.TextBox_Log = New System.Windows.Forms.TextBox()
+        Me.GroupBox_CoreTemp = New System.Windows.Forms.GroupBox()
+        Me.L_System_CT_State = New System.Windows.Forms.Label()
+        Me.L_System_CT_Model = New System.Windows.Forms.Label()
+        Me.L_System_CT_AnzahlKerne = New System.Windows.Forms.Label()
+        Me.L_System_CT_Speed = New System.Windows.Forms.Label()
+        Me.L_System_CT_Temperatur = New System.Windows.Forms.Label()
+        Me.CheckBox_Motion_Autodetect = New System.Windows.Forms.CheckBox()
+        Me.DGV_WMI = New System.Windows.Forms.DataGridView()
+        Me.C_Aktiv = New System.Windows.Forms.DataGridViewCheckBoxColumn()
+        Me.C_Ergebnis = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.C_Namespace = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.C_ReadingName = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.C_Property = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.C_Query = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.B_InstallWinControlSerivce = New System.Windows.Forms.Button()
+        Me.B_DEInstallWinControlSerivce = New System.Windows.Forms.Button()
+        Me.GroupBox_CoreTemp.SuspendLayout()
+        CType(Me.DGV_WMI, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'TextBox_Log
+        '
+        Me.TextBox_Log.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+            Or System.Windows.Forms.AnchorStyles.Left) _
+            Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.TextBox_Log.Font = New System.Drawing.Font("Consolas", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.TextBox_Log.Location = New System.Drawing.Point(12, 290)
+        Me.TextBox_Log.Multiline = True
+        Me.TextBox_Log.Name = "TextBox_Log"
+        Me.TextBox_Log.ReadOnly = True
+        Me.TextBox_Log.ScrollBars = System.Windows.Forms.ScrollBars.Both
+        Me.TextBox_Log.Size = New System.Drawing.Size(860, 230)
+        Me.TextBox_Log.TabIndex = 0
+        '
+        'GroupBox_CoreTemp
+        '
+        Me.GroupBox_CoreTemp.Controls.Add(Me.L_System_CT_State)
+        Me.GroupBox_CoreTemp.Controls.Add(Me.L_System_CT_Model)
+        Me.GroupBox_CoreTemp.Controls.Add(Me.L_System_CT_AnzahlKerne)
+        Me.GroupBox_CoreTemp.Controls.Add(Me.L_System_CT_Speed)
+        Me.GroupBox_CoreTemp.Controls.Add(Me.L_System_CT_Temperatur)
+        Me.GroupBox_CoreTemp.Location = New System.Drawing.Point(12, 12)
+        Me.GroupBox_CoreTemp.Name = "GroupBox_CoreTemp"
+        Me.GroupBox_CoreTemp.Size = New System.Drawing.Size(300, 160)
+        Me.GroupBox_CoreTemp.TabIndex = 1
+        Me.GroupBox_CoreTemp.TabStop = False
+        Me.GroupBox_CoreTemp.Text = "Core Temp"
+        '
+        'L_System_CT_State
+        '
+        Me.L_System_CT_State.AutoSize = True
+        Me.L_System_CT_State.Location = New System.Drawing.Point(8, 20)
+        Me.L_System_CT_State.Name = "L_System_CT_State"
+        Me.L_System_CT_State.Text = "..."
+        '
+        'L_System_CT_Model
+        '
+        Me.L_System_CT_Model.AutoSize = True
+        Me.L_System_CT_Model.Location = New System.Drawing.Point(8, 40)
+        Me.L_System_CT_Model.Name = "L_System_CT_Model"
+        Me.L_System_CT_Model.Text = "..."
+        '
+        'L_System_CT_AnzahlKerne
+        '
+        Me.L_System_CT_AnzahlKerne.AutoSize = True
+        Me.L_System_CT_AnzahlKerne.Location = New System.Drawing.Point(8, 60)
+        Me.L_System_CT_AnzahlKerne.Name = "L_System_CT_AnzahlKerne"
+        Me.L_System_CT_AnzahlKerne.Text = "..."
+        '
+        'L_System_CT_Speed
+        '
+        Me.L_System_CT_Speed.AutoSize = True
+        Me.L_System_CT_Speed.Location = New System.Drawing.Point(8, 80)
+        Me.L_System_CT_Speed.Name = "L_System_CT_Speed"
+        Me.L_System_CT_Speed.Text = "..."
+        '
+        'L_System_CT_Temperatur
+        '
+        Me.L_System_CT_Temperatur.AutoSize = True
+        Me.L_System_CT_Temperatur.Location = New System.Drawing.Point(8, 100)
+        Me.L_System_CT_Temperatur.Name = "L_System_CT_Temperatur"
+        Me.L_System_CT_Temperatur.Text = "..."
+        '
+        'CheckBox_Motion_Autodetect
+        '
+        Me.CheckBox_Motion_Autodetect.AutoSize = True
+        Me.CheckBox_Motion_Autodetect.Location = New System.Drawing.Point(12, 180)
+        Me.CheckBox_Motion_Autodetect.Name = "CheckBox_Motion_Autodetect"
+        Me.CheckBox_Motion_Autodetect.TabIndex = 2
+        Me.CheckBox_Motion_Autodetect.Text = "Bewegungserkennung"
+        Me.CheckBox_Motion_Autodetect.UseVisualStyleBackColor = True
+        '
+        'DGV_WMI
+        '
+        Me.DGV_WMI.AllowUserToAddRows = False
+        Me.DGV_WMI.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+            Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.DGV_WMI.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
+        Me.DGV_WMI.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.C_Aktiv, Me.C_Ergebnis, Me.C_Namespace, Me.C_ReadingName, Me.C_Property, Me.C_Query})
+        Me.DGV_WMI.Location = New System.Drawing.Point(320, 18)
+        Me.DGV_WMI.Name = "DGV_WMI"
+        Me.DGV_WMI.Size = New System.Drawing.Size(552, 224)
+        Me.DGV_WMI.TabIndex = 3
+        '
+        'C_Aktiv
+        '
+        Me.C_Aktiv.HeaderText = "Aktiv"
+        Me.C_Aktiv.Name = "C_Aktiv"
+        Me.C_Aktiv.Width = 40
+        '
+        'C_Ergebnis
+        '
+        Me.C_Ergebnis.HeaderText = "Ergebnis"
+        Me.C_Ergebnis.Name = "C_Ergebnis"
+        Me.C_Ergebnis.ReadOnly = True
+        '
+        'C_Namespace
+        '
+        Me.C_Namespace.HeaderText = "Namespace"
+        Me.C_Namespace.Name = "C_Namespace"
+        Me.C_Namespace.ReadOnly = True
+        '
+        'C_ReadingName
+        '
+        Me.C_ReadingName.HeaderText = "Reading"
+        Me.C_ReadingName.Name = "C_ReadingName"
+        Me.C_ReadingName.ReadOnly = True
+        '
+        'C_Property
+        '
+        Me.C_Property.HeaderText = "Wert"
+        Me.C_Property.Name = "C_Property"
+        Me.C_Property.ReadOnly = True
+        '
+        'C_Query
+        '
+        Me.C_Query.HeaderText = "Abfrage"
+        Me.C_Query.Name = "C_Query"
+        Me.C_Query.ReadOnly = True
+        '
+        'B_InstallWinControlSerivce
+        '
+        Me.B_InstallWinControlSerivce.Location = New System.Drawing.Point(320, 250)
+        Me.B_InstallWinControlSerivce.Name = "B_InstallWinControlSerivce"
+        Me.B_InstallWinControlSerivce.Size = New System.Drawing.Size(130, 23)
+        Me.B_InstallWinControlSerivce.TabIndex = 4
+        Me.B_InstallWinControlSerivce.Text = "Dienst installieren"
+        Me.B_InstallWinControlSerivce.UseVisualStyleBackColor = True
+        '
+        'B_DEInstallWinControlSerivce
+        '
+        Me.B_DEInstallWinControlSerivce.Location = New System.Drawing.Point(456, 250)
+        Me.B_DEInstallWinControlSerivce.Name = "B_DEInstallWinControlSerivce"
+        Me.B_DEInstallWinControlSerivce.Size = New System.Drawing.Size(130, 23)
+        Me.B_DEInstallWinControlSerivce.TabIndex = 5
+        Me.B_DEInstallWinControlSerivce.Text = "Dienst deinstallieren"
+        Me.B_DEInstallWinControlSerivce.UseVisualStyleBackColor = True
+        '
+        'Form1
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(884, 532)
+        Me.Controls.Add(Me.TextBox_Log)
+        Me.Controls.Add(Me.GroupBox_CoreTemp)
+        Me.Controls.Add(Me.CheckBox_Motion_Autodetect)
+        Me.Controls.Add(Me.DGV_WMI)
+        Me.Controls.Add(Me.B_InstallWinControlSerivce)
+        Me.Controls.Add(Me.B_DEInstallWinControlSerivce)
+        Me.Name = "Form1"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "FHEM WinConnect"
+        Me.GroupBox_CoreTemp.ResumeLayout(False)
+        Me.GroupBox_CoreTemp.PerformLayout()
+        CType(Me.DGV_WMI, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
+    Friend WithEvents TextBox_Log As System.Windows.Forms.TextBox
+    Friend WithEvents GroupBox_CoreTemp As System.Windows.Forms.GroupBox
+    Friend WithEvents L_System_CT_State As System.Windows.Forms.Label
+    Friend WithEvents L_System_CT_Model As System.Windows.Forms.Label
+    Friend WithEvents L_System_CT_AnzahlKerne As System.Windows.Forms.Label
+    Friend WithEvents L_System_CT_Speed As System.Windows.Forms.Label
+    Friend WithEvents L_System_CT_Temperatur As System.Windows.Forms.Label
+    Friend WithEvents CheckBox_Motion_Autodetect As System.Windows.Forms.CheckBox
+    Friend WithEvents DGV_WMI As System.Windows.Forms.DataGridView
+    Friend WithEvents C_Aktiv As System.Windows.Forms.DataGridViewCheckBoxColumn
+    Friend WithEvents C_Ergebnis As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents C_Namespace As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents C_ReadingName As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents C_Property As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents C_Query As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents B_InstallWinControlSerivce As System.Windows.Forms.Button
+    Friend WithEvents B_DEInstallWinControlSerivce As System.Windows.Forms.Button
+End Class
