@@ -23,6 +23,17 @@ Partial Class Form1
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
+        Me.GroupBox_FHEM = New System.Windows.Forms.GroupBox()
+        Me.L_FHEM_State = New System.Windows.Forms.Label()
+        Me.L_FHEM_Benutzername = New System.Windows.Forms.Label()
+        Me.TextBox_FHEM_Benutzername = New System.Windows.Forms.TextBox()
+        Me.L_FHEM_Benutzerkennwort = New System.Windows.Forms.Label()
+        Me.TextBox_FHEM_Benutzerkennwort = New System.Windows.Forms.TextBox()
+        Me.B_FHEM_Speichern = New System.Windows.Forms.Button()
+        Me.B_Support = New System.Windows.Forms.Button()
+        Me.B_Exit = New System.Windows.Forms.Button()
+        Me.NotifyIcon1 = New System.Windows.Forms.NotifyIcon(Me.components)
+        Me.Timer_FHEM = New System.Windows.Forms.Timer(Me.components)
         Me.TextBox_Log = New System.Windows.Forms.TextBox()
         Me.GroupBox_CoreTemp = New System.Windows.Forms.GroupBox()
         Me.L_System_CT_State = New System.Windows.Forms.Label()
@@ -40,9 +51,97 @@ Partial Class Form1
         Me.C_Query = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.B_InstallWinControlSerivce = New System.Windows.Forms.Button()
         Me.B_DEInstallWinControlSerivce = New System.Windows.Forms.Button()
+        Me.GroupBox_FHEM.SuspendLayout()
         Me.GroupBox_CoreTemp.SuspendLayout()
         CType(Me.DGV_WMI, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
+        '
+        'GroupBox_FHEM
+        '
+        Me.GroupBox_FHEM.Controls.Add(Me.L_FHEM_State)
+        Me.GroupBox_FHEM.Controls.Add(Me.L_FHEM_Benutzername)
+        Me.GroupBox_FHEM.Controls.Add(Me.TextBox_FHEM_Benutzername)
+        Me.GroupBox_FHEM.Controls.Add(Me.L_FHEM_Benutzerkennwort)
+        Me.GroupBox_FHEM.Controls.Add(Me.TextBox_FHEM_Benutzerkennwort)
+        Me.GroupBox_FHEM.Controls.Add(Me.B_FHEM_Speichern)
+        Me.GroupBox_FHEM.Location = New System.Drawing.Point(12, 12)
+        Me.GroupBox_FHEM.Name = "GroupBox_FHEM"
+        Me.GroupBox_FHEM.Size = New System.Drawing.Size(300, 110)
+        Me.GroupBox_FHEM.TabIndex = 6
+        Me.GroupBox_FHEM.TabStop = False
+        Me.GroupBox_FHEM.Text = "FHEM"
+        '
+        'L_FHEM_State
+        '
+        Me.L_FHEM_State.AutoSize = True
+        Me.L_FHEM_State.Location = New System.Drawing.Point(8, 20)
+        Me.L_FHEM_State.Name = "L_FHEM_State"
+        Me.L_FHEM_State.Text = "nicht verbunden"
+        '
+        'L_FHEM_Benutzername
+        '
+        Me.L_FHEM_Benutzername.AutoSize = True
+        Me.L_FHEM_Benutzername.Location = New System.Drawing.Point(8, 44)
+        Me.L_FHEM_Benutzername.Name = "L_FHEM_Benutzername"
+        Me.L_FHEM_Benutzername.Text = "Benutzer"
+        '
+        'TextBox_FHEM_Benutzername
+        '
+        Me.TextBox_FHEM_Benutzername.Location = New System.Drawing.Point(80, 41)
+        Me.TextBox_FHEM_Benutzername.Name = "TextBox_FHEM_Benutzername"
+        Me.TextBox_FHEM_Benutzername.Size = New System.Drawing.Size(130, 20)
+        Me.TextBox_FHEM_Benutzername.TabIndex = 0
+        '
+        'L_FHEM_Benutzerkennwort
+        '
+        Me.L_FHEM_Benutzerkennwort.AutoSize = True
+        Me.L_FHEM_Benutzerkennwort.Location = New System.Drawing.Point(8, 72)
+        Me.L_FHEM_Benutzerkennwort.Name = "L_FHEM_Benutzerkennwort"
+        Me.L_FHEM_Benutzerkennwort.Text = "Kennwort"
+        '
+        'TextBox_FHEM_Benutzerkennwort
+        '
+        Me.TextBox_FHEM_Benutzerkennwort.Location = New System.Drawing.Point(80, 69)
+        Me.TextBox_FHEM_Benutzerkennwort.Name = "TextBox_FHEM_Benutzerkennwort"
+        Me.TextBox_FHEM_Benutzerkennwort.PasswordChar = Global.Microsoft.VisualBasic.ChrW(42)
+        Me.TextBox_FHEM_Benutzerkennwort.Size = New System.Drawing.Size(130, 20)
+        Me.TextBox_FHEM_Benutzerkennwort.TabIndex = 1
+        '
+        'B_FHEM_Speichern
+        '
+        Me.B_FHEM_Speichern.Location = New System.Drawing.Point(216, 67)
+        Me.B_FHEM_Speichern.Name = "B_FHEM_Speichern"
+        Me.B_FHEM_Speichern.Size = New System.Drawing.Size(75, 23)
+        Me.B_FHEM_Speichern.TabIndex = 2
+        Me.B_FHEM_Speichern.Text = "Speichern"
+        Me.B_FHEM_Speichern.UseVisualStyleBackColor = True
+        '
+        'B_Support
+        '
+        Me.B_Support.Location = New System.Drawing.Point(592, 250)
+        Me.B_Support.Name = "B_Support"
+        Me.B_Support.Size = New System.Drawing.Size(100, 23)
+        Me.B_Support.TabIndex = 7
+        Me.B_Support.Text = "Support"
+        Me.B_Support.UseVisualStyleBackColor = True
+        '
+        'B_Exit
+        '
+        Me.B_Exit.Location = New System.Drawing.Point(797, 250)
+        Me.B_Exit.Name = "B_Exit"
+        Me.B_Exit.Size = New System.Drawing.Size(75, 23)
+        Me.B_Exit.TabIndex = 8
+        Me.B_Exit.Text = "Beenden"
+        Me.B_Exit.UseVisualStyleBackColor = True
+        '
+        'NotifyIcon1
+        '
+        Me.NotifyIcon1.Text = "FHEM WinConnect"
+        Me.NotifyIcon1.Visible = True
+        '
+        'Timer_FHEM
+        '
+        Me.Timer_FHEM.Interval = 1000
         '
         'TextBox_Log
         '
@@ -50,12 +149,12 @@ Partial Class Form1
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.TextBox_Log.Font = New System.Drawing.Font("Consolas", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.TextBox_Log.Location = New System.Drawing.Point(12, 290)
+        Me.TextBox_Log.Location = New System.Drawing.Point(12, 282)
         Me.TextBox_Log.Multiline = True
         Me.TextBox_Log.Name = "TextBox_Log"
         Me.TextBox_Log.ReadOnly = True
         Me.TextBox_Log.ScrollBars = System.Windows.Forms.ScrollBars.Both
-        Me.TextBox_Log.Size = New System.Drawing.Size(860, 230)
+        Me.TextBox_Log.Size = New System.Drawing.Size(860, 238)
         Me.TextBox_Log.TabIndex = 0
         '
         'GroupBox_CoreTemp
@@ -65,9 +164,9 @@ Partial Class Form1
         Me.GroupBox_CoreTemp.Controls.Add(Me.L_System_CT_AnzahlKerne)
         Me.GroupBox_CoreTemp.Controls.Add(Me.L_System_CT_Speed)
         Me.GroupBox_CoreTemp.Controls.Add(Me.L_System_CT_Temperatur)
-        Me.GroupBox_CoreTemp.Location = New System.Drawing.Point(12, 12)
+        Me.GroupBox_CoreTemp.Location = New System.Drawing.Point(12, 128)
         Me.GroupBox_CoreTemp.Name = "GroupBox_CoreTemp"
-        Me.GroupBox_CoreTemp.Size = New System.Drawing.Size(300, 160)
+        Me.GroupBox_CoreTemp.Size = New System.Drawing.Size(300, 120)
         Me.GroupBox_CoreTemp.TabIndex = 1
         Me.GroupBox_CoreTemp.TabStop = False
         Me.GroupBox_CoreTemp.Text = "Core Temp"
@@ -110,7 +209,7 @@ Partial Class Form1
         'CheckBox_Motion_Autodetect
         '
         Me.CheckBox_Motion_Autodetect.AutoSize = True
-        Me.CheckBox_Motion_Autodetect.Location = New System.Drawing.Point(12, 180)
+        Me.CheckBox_Motion_Autodetect.Location = New System.Drawing.Point(12, 254)
         Me.CheckBox_Motion_Autodetect.Name = "CheckBox_Motion_Autodetect"
         Me.CheckBox_Motion_Autodetect.TabIndex = 2
         Me.CheckBox_Motion_Autodetect.Text = "Bewegungserkennung"
@@ -193,9 +292,14 @@ Partial Class Form1
         Me.Controls.Add(Me.DGV_WMI)
         Me.Controls.Add(Me.B_InstallWinControlSerivce)
         Me.Controls.Add(Me.B_DEInstallWinControlSerivce)
+        Me.Controls.Add(Me.GroupBox_FHEM)
+        Me.Controls.Add(Me.B_Support)
+        Me.Controls.Add(Me.B_Exit)
         Me.Name = "Form1"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "FHEM WinConnect"
+        Me.GroupBox_FHEM.ResumeLayout(False)
+        Me.GroupBox_FHEM.PerformLayout()
         Me.GroupBox_CoreTemp.ResumeLayout(False)
         Me.GroupBox_CoreTemp.PerformLayout()
         CType(Me.DGV_WMI, System.ComponentModel.ISupportInitialize).EndInit()
@@ -221,4 +325,15 @@ Partial Class Form1
     Friend WithEvents C_Query As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents B_InstallWinControlSerivce As System.Windows.Forms.Button
     Friend WithEvents B_DEInstallWinControlSerivce As System.Windows.Forms.Button
+    Friend WithEvents GroupBox_FHEM As System.Windows.Forms.GroupBox
+    Friend WithEvents L_FHEM_State As System.Windows.Forms.Label
+    Friend WithEvents L_FHEM_Benutzername As System.Windows.Forms.Label
+    Friend WithEvents TextBox_FHEM_Benutzername As System.Windows.Forms.TextBox
+    Friend WithEvents L_FHEM_Benutzerkennwort As System.Windows.Forms.Label
+    Friend WithEvents TextBox_FHEM_Benutzerkennwort As System.Windows.Forms.TextBox
+    Friend WithEvents B_FHEM_Speichern As System.Windows.Forms.Button
+    Friend WithEvents B_Support As System.Windows.Forms.Button
+    Friend WithEvents B_Exit As System.Windows.Forms.Button
+    Friend WithEvents NotifyIcon1 As System.Windows.Forms.NotifyIcon
+    Friend WithEvents Timer_FHEM As System.Windows.Forms.Timer
 End Class

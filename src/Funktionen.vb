@@ -2974,7 +2974,7 @@ Public Class Funktionen
 
                 For Each Tmp As String In myWebClient.ResponseHeaders.ToString.Split(Chr(10))
                     If Tmp.IndexOf("csrf_") >= 0 Then
-                        FHEM_fwcsrf = Tmp.Substring(Tmp.IndexOf("csrf_"))
+                        FHEM_fwcsrf = Tmp.Substring(Tmp.IndexOf("csrf_")).Trim
                         Exit For
                     End If
                 Next

@@ -3,6 +3,10 @@ Imports Microsoft.Win32
 ''' <summary>J1 start and J2 licence gate, through start's own Load as the program shows it.</summary>
 Public Class StartTests
 
+    Public Sub New()
+        UI.SeedRegistry()
+    End Sub
+
     Private Shared Function EULA() As String
         Return Funktionen.RegistryUserReadValue(Funktionen.WinControl_Const_RegistryPath, "EULA")
     End Function
@@ -47,6 +51,20 @@ Public Class StartTests
             Assert.True(Program.WaitForExit(15000))
         End Using
         Assert.Equal("0", EULA())
+    End Sub
+
+    <Fact>
+    Public Sub MainWindow_Beenden_EndsProgram()
+        UI.ClearSettings()
+        Funktionen.Registry_Write_Value_User(Funktionen.WinControl_Const_RegistryPath, "EULA", "1")
+        Using Program As Process = UI.StartProgram("")
+            Dim Button As String = UI.WaitForWindow("^Beenden$")
+            Assert.NotEqual("", Button)
+
+            UI.Xdotool("mousemove --window " & Button & " 10 10 click 1")
+
+            Assert.True(Program.WaitForExit(15000))
+        End Using
     End Sub
 
 End Class

@@ -1,21 +1,42 @@
 Imports Microsoft.Win32
 
 ''' <summary>
-''' Runs forms as the program does: on a thread of their own with a message loop, so that the
-''' default instances (My.Forms) are new for each test.
+''' Runs forms as the program does, on a thread with a message loop; a closed form's default
+''' instance (My.Forms) is made anew when a test uses it again.
 ''' </summary>
 Public Module UI
+
+    Private UIThread As Threading.Thread
+    Private Host As Control
 
     ''' <summary>
     ''' Calls Start inside the message loop, then Poll on every tick until Poll returns True or
     ''' TimeoutMs has passed; then closes the forms. Returns whether Poll returned True.
     ''' </summary>
     Public Function Run(ByVal Start As Action, ByVal Poll As Func(Of Boolean), Optional ByVal TimeoutMs As Integer = 20000) As Boolean
+        ' One message loop on one thread serves all tests: Mono's X11 driver does not run a
+        ' second loop on a new thread reliably.
+        If UIThread Is Nothing Then
+            Dim Ready As New Threading.ManualResetEvent(False)
+            UIThread = New Threading.Thread(
+                Sub()
+                    Host = New Control
+                    Host.CreateControl()
+                    Ready.Set()
+                    Application.Run()
+                End Sub) With {.IsBackground = True}
+            UIThread.SetApartmentState(Threading.ApartmentState.STA)
+            UIThread.Start()
+            Ready.WaitOne()
+        End If
+
         Dim Done As Boolean = False
         Dim Failure As Exception = Nothing
-        Dim T As New Threading.Thread(
+        Dim Finished As New Threading.ManualResetEvent(False)
+        Host.BeginInvoke(New MethodInvoker(
             Sub()
                 Dim Started As Date = Date.Now
+                Dim Depth As Integer = Integer.MaxValue
                 ' Start gets a timer of its own: a dialog it opens runs a nested loop, in which
                 ' the poll timer goes on ticking.
                 Dim Starter As New Timer With {.Interval = 50}
@@ -23,6 +44,7 @@ Public Module UI
                 AddHandler Starter.Tick,
                     Sub()
                         Starter.Stop()
+                        Depth = New StackTrace().FrameCount
                         Try
                             Start()
                         Catch ex As Exception
@@ -31,26 +53,28 @@ Public Module UI
                     End Sub
                 AddHandler Tick.Tick,
                     Sub()
-                        Try
-                            If Poll() Then Done = True
-                        Catch ex As Exception
-                            Failure = ex
-                        End Try
-                        If Done Or Failure IsNot Nothing Or (Date.Now - Started).TotalMilliseconds > TimeoutMs Then
+                        ' A tick inside another handler's message pumping (the program's own waits)
+                        ' is deeper in the stack: the run ends only from the top, once those are done.
+                        Dim Here As Integer = New StackTrace().FrameCount
+                        If Not Done Then
+                            Try
+                                If Poll() Then Done = True
+                            Catch ex As Exception
+                                Failure = ex
+                            End Try
+                        End If
+                        If (Done Or Failure IsNot Nothing Or (Date.Now - Started).TotalMilliseconds > TimeoutMs) And Here <= Depth Then
                             Tick.Stop()
                             For Each F As Form In Application.OpenForms.Cast(Of Form).ToList
                                 F.Close()
                             Next
-                            Application.ExitThread()
+                            Finished.Set()
                         End If
                     End Sub
                 Starter.Start()
                 Tick.Start()
-                Application.Run()
-            End Sub)
-        T.SetApartmentState(Threading.ApartmentState.STA)
-        T.Start()
-        T.Join()
+            End Sub))
+        Finished.WaitOne()
         If Failure IsNot Nothing Then Throw New Exception("UI failure", Failure)
         Return Done
     End Function
@@ -60,9 +84,11 @@ Public Module UI
         Return Application.OpenForms.OfType(Of T).FirstOrDefault
     End Function
 
-    ''' <summary>Starts the program as its own process (mono WinControl.exe), under the tests' settings.</summary>
+    ''' <summary>Starts the program as its own process (mono WinControl.exe), under the tests' settings; its output goes to program.log in TEMP.</summary>
     Public Function StartProgram(ByVal Arguments As String) As Process
-        Return Process.Start(New ProcessStartInfo("mono", """" & GetType(Form1).Assembly.Location & """ " & Arguments) With {.UseShellExecute = False})
+        Dim Temp As String = Environment.GetEnvironmentVariable("TEMP")
+        IO.Directory.CreateDirectory(Temp)
+        Return Process.Start(New ProcessStartInfo("/bin/sh", "-c 'exec mono """ & GetType(Form1).Assembly.Location & """ " & Arguments & " >> " & Temp & "/program.log 2>&1'") With {.UseShellExecute = False})
     End Function
 
     ''' <summary>Runs xdotool on the X display and returns what it printed.</summary>
@@ -83,6 +109,13 @@ Public Module UI
         Next
         Return ""
     End Function
+
+    ''' <summary>Seeds the machine values of the registry (stubs/RegistrySeed).</summary>
+    Public Sub SeedRegistry()
+        Using Seed As Process = Process.Start(New ProcessStartInfo("mono", """" & IO.Path.Combine(FHEMStandIn.Stubs, "RegistrySeed.exe") & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Seed.WaitForExit()
+        End Using
+    End Sub
 
     ''' <summary>Removes the program's settings, as on a PC where it never ran.</summary>
     Public Sub ClearSettings()

@@ -1,0 +1,68 @@
+Imports System.Net
+
+''' <summary>
+''' The FHEM stand-in (stubs/FHEM) as a process on a free port of 127.0.0.1, and the program's FHEM
+''' settings pointed at it, as a new start of the program would have them.
+''' </summary>
+Public Class FHEMStandIn
+    Implements IDisposable
+
+    Public Shared ReadOnly Stubs As String = IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(FHEMStandIn).Assembly.Location), "..", "..", "..", "..", "stubs", "bin"))
+    Public ReadOnly Port As Integer
+    Private ReadOnly Server As Process
+    Private ReadOnly Login As NetworkCredential
+
+    Public Sub New(Optional ByVal User As String = "", Optional ByVal Password As String = "", Optional ByVal Folder As String = "")
+        Dim Free As New Sockets.TcpListener(IPAddress.Loopback, 0)
+        Free.Start()
+        Port = CType(Free.LocalEndpoint, IPEndPoint).Port
+        Free.Stop()
+        If User <> "" Then Login = New NetworkCredential(User, Password)
+
+        Dim Arguments As String = """" & IO.Path.Combine(Stubs, "FHEM.exe") & """ " & Port & " WinConnect.PC"
+        If Folder <> "" OrElse User <> "" Then Arguments &= " """ & If(Folder = "", ".", Folder) & """"
+        If User <> "" Then Arguments &= " " & User & " " & Password
+        Server = Process.Start(New ProcessStartInfo("mono", Arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Server.StandardOutput.ReadLine()
+
+        Funktionen.FHEM_IPAdresse = "127.0.0.1"
+        Funktionen.FHEM_Port = Port.ToString
+        Funktionen.FHEM_URL = "fhem"
+        Funktionen.FHEM_Devicename = "WinConnect.PC"
+        Funktionen.FHEM_ServerURL = ""
+        Funktionen.FHEM_IsConnected = False
+        Funktionen.FHEM_LastConnectErrorDate = Date.Now.AddDays(-1)
+        Funktionen.FHEM_SendIsRunning = False
+        Funktionen.FHEM_ConnectCheckISRunning = False
+        Funktionen.FHEM_Timer_IsRunning = False
+        Funktionen.FHEM_SET_Arraylist.Clear()
+        Funktionen.FHEM_Benutzername = ""
+        Funktionen.FHEM_Benutzerkennwort = ""
+        Funktionen.WinControl_IsCloseing = False
+    End Sub
+
+    ''' <summary>Sends an FHEM command as the web interface takes it and returns the answer.</summary>
+    Public Function Command(ByVal Text As String) As String
+        Using Client As New WebClient With {.Credentials = Login}
+            Client.DownloadString("http://127.0.0.1:" & Port & "/fhem")
+            Dim Token As String = Client.ResponseHeaders("X-FHEM-csrfToken")
+            Return Client.DownloadString("http://127.0.0.1:" & Port & "/fhem?cmd=" & Uri.EscapeDataString(Text) & "&fwcsrf=" & Token & "&XHR=1")
+        End Using
+    End Function
+
+    ''' <summary>The value of a reading of the device, Nothing if it has none.</summary>
+    Public Function Reading(ByVal Name As String) As String
+        For Each Line As String In Command("list WinConnect.PC").Split(ControlChars.Lf)
+            Dim Words As String() = Line.Trim.Split(New String() {"   "}, 3, StringSplitOptions.None)
+            If Words.Length = 3 AndAlso Words(1) = Name Then Return Words(2)
+        Next
+        Return Nothing
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not Server.HasExited Then Server.Kill()
+        Server.WaitForExit()
+        Server.Dispose()
+    End Sub
+
+End Class
