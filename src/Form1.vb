@@ -6,6 +6,8 @@ Public Class Form1
 
     Private FHEM_DeviceIsAvailable As Boolean = False
     Private FHEM_LastConnectCheckDate As Date = DateTime.Now
+    Private Shared Server As Net.HttpListener
+    Private Shared Server_Context As Threading.SynchronizationContext
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         NotifyIcon1.Icon = My.Resources.fhem_disconnected
@@ -22,6 +24,25 @@ Public Class Form1
         End Try
         TextBox_FHEM_Benutzername.Text = FHEM_Benutzername
         TextBox_FHEM_Benutzerkennwort.Text = FHEM_Benutzerkennwort
+
+        ' The settings that FHEM's commands keep in the registry.
+        spoken_filename = Application.StartupPath & "\speechcommands.xml"
+        Dim Wert As String = RegistryUserReadValue(WinControl_Const_RegistryPath, "user_aktividletime")
+        If IsNumeric(Wert) Then UserAktiv_aktividletime = CInt(Wert)
+        Wert = RegistryUserReadValue(WinControl_Const_RegistryPath, "speechquality")
+        If IsNumeric(Wert) Then spoken_quality = CInt(Wert)
+        Wert = RegistryUserReadValue(WinControl_Const_RegistryPath, "checkperformance_interval")
+        If IsNumeric(Wert) Then Performance_Reg_Interval = CInt(Wert)
+        Wert = RegistryUserReadValue(WinControl_Const_RegistryPath, "file_order")
+        If Wert = "ascending" Or Wert = "descending" Then FileChange_Order = Wert
+        Wert = RegistryUserReadValue(WinControl_Const_RegistryPath, "file_filter")
+        If Wert <> "cannot read the string" Then FileChange_filter = Wert
+        Wert = RegistryUserReadValue(WinControl_Const_RegistryPath, "file_dir")
+        If Wert <> "cannot read the string" Then FileChange_Dir = Wert
+        Wert = RegistryUserReadValue(WinControl_Const_RegistryPath, "picture_dir")
+        If Wert <> "cannot read the string" Then Picture_Dir = Wert
+
+        Server_Start()
         Timer_FHEM.Start()
     End Sub
 
@@ -49,6 +70,7 @@ Public Class Form1
         FHEM_Timer_IsRunning = True
         Try
             FHEM_SendReadings()
+            Notify_Show()
             Log_Show()
         Finally
             FHEM_Timer_IsRunning = False
@@ -108,6 +130,93 @@ Public Class Form1
         Next
     End Sub
 
+    ''' <summary>
+    ''' Listens for FHEM's commands: on 8183 in SERVICE mode, else on the user's
+    ''' Server_ConnectPort (8183 where none is set). Each request is answered at once and its
+    ''' handler runs on the window's thread. One server serves the program while it runs.
+    ''' </summary>
+    Private Sub Server_Start()
+        If Server IsNot Nothing Then Exit Sub
+        Server_Context = Threading.SynchronizationContext.Current
+        Dim Port As String = RegistryUserReadValue_GUI(WinControl_Const_RegistryPath, "Server_ConnectPort")
+        If WinControl_IsRunningAsService OrElse Not IsNumeric(Port) Then Port = "8183"
+        Try
+            Server = New Net.HttpListener
+            Server.Prefixes.Add("http://*:" & Port & "/")
+            Server.Start()
+            WinControl_Server_IsStarted = True
+            Log_Write(Log_Const_SERVER, "server started on port " & Port, True)
+            Dim Listen As New Threading.Thread(AddressOf Server_Listen) With {.IsBackground = True}
+            Listen.Start()
+        Catch ex As Exception
+            Log_Write(Log_Const_SERVER, "server ERROR = " & ex.Message, True)
+        End Try
+    End Sub
+
+    Private Shared Sub Server_Listen()
+        Do While Server.IsListening
+            Try
+                Dim Context As Net.HttpListenerContext = Server.GetContext()
+                Dim Client As String = Context.Request.RemoteEndPoint.Address.ToString
+                Dim Anfrage As String = Context.Request.RawUrl
+                If Anfrage.ToUpper.StartsWith("/FHEM/SERVICECONFIG") Then Anfrage = Uri.UnescapeDataString(Anfrage)
+                Context.Response.Close()
+                Server_Context.Post(Sub() Server_Request(Client, Anfrage), Nothing)
+            Catch ex As Exception
+                If Server.IsListening Then Log_Write(Log_Const_SERVER, "server ERROR = " & ex.Message, True)
+            End Try
+        Loop
+    End Sub
+
+    Private Shared Sub Server_Request(ByVal Client As String, ByVal Anfrage As String)
+        If FHEM_IsAllowdServer(Client) Then
+            Log_Write(Log_Const_SERVER, "request " & Anfrage, True)
+            Server_Dispatch(Anfrage)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Runs the ToDo_ function that the request names: "/fhem/&lt;command&gt;=..." or
+    ''' "/FHEM/&lt;command&gt; ...", as ToDo_&lt;command&gt; or ToDo_set&lt;command&gt;. Returns the handler's result,
+    ''' False for an unknown command.
+    ''' </summary>
+    Public Shared Function Server_Dispatch(ByVal Anfrage As String) As Boolean
+        Dim Befehl As String = Anfrage.Substring(Anfrage.IndexOf("/", 1) + 1).Split("="c, " "c)(0)
+        Select Case Befehl.ToLower
+            Case "ttsmsg"
+                tts_WebAnfrage = Anfrage
+                ToDo_ttsmsg()
+                Return True
+            Case "showfile"
+                Return ToDo_command(Anfrage, True)
+        End Select
+
+        Dim Flags As Reflection.BindingFlags = Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.IgnoreCase
+        Dim Handler As Reflection.MethodInfo = If(GetType(Funktionen).GetMethod("ToDo_" & Befehl, Flags), GetType(Funktionen).GetMethod("ToDo_set" & Befehl, Flags))
+        If Handler Is Nothing OrElse Handler.GetParameters.Length = 0 OrElse Handler.GetParameters(0).ParameterType IsNot GetType(String) Then
+            Log_Write(Log_Const_SERVER, "unknown command " & Befehl, True)
+            Return False
+        End If
+        Return CBool(Handler.Invoke(Nothing, If(Handler.GetParameters.Length = 2, {Anfrage, False}, {CObj(Anfrage)})))
+    End Function
+
+    ''' <summary>Shows what notifymsg and messagebox left in the registry, then clears it.</summary>
+    Private Sub Notify_Show()
+        Dim Text As String = RegistryUserReadValue_GUI(WinControl_Const_RegistryPath, "notifytext")
+        If Text <> "" AndAlso Text <> "cannot read the string" Then
+            Registry_Write_Value_User_GUI(WinControl_Const_RegistryPath, "notifytext", "")
+            NotifyIcon1.ShowBalloonTip(10000, "FHEM", Text, ToolTipIcon.Info)
+            notify_Showed = True
+            notify_LastDate = DateTime.Now
+            Log_Write(Log_Const_NOTIFY, Text, True)
+        End If
+        Text = RegistryUserReadValue_GUI(WinControl_Const_RegistryPath, "messageboxtext")
+        If Text <> "" AndAlso Text <> "cannot read the string" Then
+            Registry_Write_Value_User_GUI(WinControl_Const_RegistryPath, "messageboxtext", "")
+            MsgBox(Text, MsgBoxStyle.Information, "FHEM")
+        End If
+    End Sub
+
     Private Sub B_FHEM_Speichern_Click(sender As Object, e As EventArgs) Handles B_FHEM_Speichern.Click
         FHEM_Benutzername = TextBox_FHEM_Benutzername.Text
         FHEM_Benutzerkennwort = TextBox_FHEM_Benutzerkennwort.Text
@@ -134,6 +243,7 @@ Public Class Form1
     Public Sub Application_Exit(ByVal Restart As Boolean)
         WinControl_IsCloseing = True
         Timer_FHEM.Stop()
+        If Server IsNot Nothing Then Server.Close()
         NotifyIcon1.Visible = False
         Log_Write(Log_Const_GUI, "WinControl stop", True)
         If Restart Then

@@ -1,0 +1,58 @@
+''' <summary>J5 command server: FHEM's requests reach the ToDo_ handlers through Form1's server.</summary>
+Public Class CommandServerTests
+
+    Private Shared Function MainWindow() As Form1
+        Return Global.WinControl.My.MyProject.Forms.Form1
+    End Function
+
+    Public Sub New()
+        UI.ClearSettings()
+        UI.SeedRegistry()
+    End Sub
+
+    <Fact>
+    Public Sub Server_CommandHide_StartsProgram_AndSetsLastCommand()
+        Dim Marker As String = IO.Path.Combine(IO.Path.GetTempPath, "wincontrol-commandhide-" & Guid.NewGuid.ToString("N"))
+        Using FHEM As New FHEMStandIn
+            Dim Sent As Boolean = False
+            Assert.True(UI.Run(Sub() MainWindow().Show(),
+                Function()
+                    If Not Sent AndAlso Funktionen.WinControl_Server_IsStarted Then
+                        Using Client As New Net.WebClient
+                            Client.DownloadString("http://127.0.0.1:8183/fhem/commandhide=WinConnect.PC%20commandhide%20touch%20" & Marker)
+                        End Using
+                        Sent = True
+                    End If
+                    Return IO.File.Exists(Marker) AndAlso FHEM.Reading("last_command") = "touch " & Marker
+                End Function))
+        End Using
+        IO.File.Delete(Marker)
+    End Sub
+
+    <Fact>
+    Public Sub Server_AllowsOnlyTheFHEMAddress()
+        Funktionen.FHEM_IPAdresse = "127.0.0.1"
+        Assert.True(Funktionen.FHEM_IsAllowdServer("127.0.0.1"))
+        Assert.False(Funktionen.FHEM_IsAllowdServer("192.0.2.7"))
+    End Sub
+
+    <Fact>
+    Public Sub Dispatch_BothRequestForms_UnknownAndMalformed()
+        UI.Run(Sub()
+                   Assert.True(MainWindow().Server_Dispatch("/fhem/user_aktividletime=30"))
+                   Assert.Equal(30, Funktionen.UserAktiv_aktividletime)
+                   Assert.False(MainWindow().Server_Dispatch("/fhem/user_aktividletime=abc"))
+                   Assert.Equal(30, Funktionen.UserAktiv_aktividletime)
+                   Assert.False(MainWindow().Server_Dispatch("/fhem/nosuchcommand=1"))
+
+                   Funktionen.WinControl_IsRunningAsService = True
+                   Try
+                       Assert.True(MainWindow().Server_Dispatch("/FHEM/SERVICECONFIGWRITE type_service_file service"))
+                   Finally
+                       Funktionen.WinControl_IsRunningAsService = False
+                   End Try
+                   Assert.Equal("service", Funktionen.RegistryReadValue(Funktionen.WinControl_Const_RegistryPath, "type_service_file"))
+               End Sub, Function() True)
+    End Sub
+
+End Class
