@@ -1,10 +1,6 @@
 ''' <summary>J5 command server: FHEM's requests reach the ToDo_ handlers through Form1's server.</summary>
 Public Class CommandServerTests
 
-    Private Shared Function MainWindow() As Form1
-        Return Global.WinControl.My.MyProject.Forms.Form1
-    End Function
-
     Public Sub New()
         UI.ClearSettings()
         UI.SeedRegistry()
@@ -15,7 +11,7 @@ Public Class CommandServerTests
         Dim Marker As String = IO.Path.Combine(IO.Path.GetTempPath, "wincontrol-commandhide-" & Guid.NewGuid.ToString("N"))
         Using FHEM As New FHEMStandIn
             Dim Sent As Boolean = False
-            Assert.True(UI.Run(Sub() MainWindow().Show(),
+            Assert.True(UI.Run(Sub() UI.MainWindow().Show(),
                 Function()
                     If Not Sent AndAlso Funktionen.WinControl_Server_IsStarted Then
                         Using Client As New Net.WebClient
@@ -39,15 +35,15 @@ Public Class CommandServerTests
     <Fact>
     Public Sub Dispatch_BothRequestForms_UnknownAndMalformed()
         UI.Run(Sub()
-                   Assert.True(MainWindow().Server_Dispatch("/fhem/user_aktividletime=30"))
+                   Assert.True(UI.MainWindow().Server_Dispatch("/fhem/user_aktividletime=30"))
                    Assert.Equal(30, Funktionen.UserAktiv_aktividletime)
-                   Assert.False(MainWindow().Server_Dispatch("/fhem/user_aktividletime=abc"))
+                   Assert.False(UI.MainWindow().Server_Dispatch("/fhem/user_aktividletime=abc"))
                    Assert.Equal(30, Funktionen.UserAktiv_aktividletime)
-                   Assert.False(MainWindow().Server_Dispatch("/fhem/nosuchcommand=1"))
+                   Assert.False(UI.MainWindow().Server_Dispatch("/fhem/nosuchcommand=1"))
 
                    Funktionen.WinControl_IsRunningAsService = True
                    Try
-                       Assert.True(MainWindow().Server_Dispatch("/FHEM/SERVICECONFIGWRITE type_service_file service"))
+                       Assert.True(UI.MainWindow().Server_Dispatch("/FHEM/SERVICECONFIGWRITE type_service_file service"))
                    Finally
                        Funktionen.WinControl_IsRunningAsService = False
                    End Try

@@ -1,12 +1,8 @@
 ''' <summary>J3 main window, J4 FHEM link and J16 support report, through Form1 as the program shows it.</summary>
 Public Class FHEMLinkTests
 
-    Private Shared Function MainWindow() As Form1
-        Return Global.WinControl.My.MyProject.Forms.Form1
-    End Function
-
     Private Shared Function Connected() As Boolean
-        Return Funktionen.FHEM_IsConnected AndAlso MainWindow().L_FHEM_State.Text.StartsWith("verbunden mit")
+        Return Funktionen.FHEM_IsConnected AndAlso UI.MainWindow().L_FHEM_State.Text.StartsWith("verbunden mit")
     End Function
 
     Public Sub New()
@@ -17,7 +13,7 @@ Public Class FHEMLinkTests
     <Fact>
     Public Sub Link_Connects_AndSendsStatusReadings()
         Using FHEM As New FHEMStandIn
-            Assert.True(UI.Run(Sub() MainWindow().Show(),
+            Assert.True(UI.Run(Sub() UI.MainWindow().Show(),
                                Function() Connected() AndAlso FHEM.Reading("bios_boardversion") IsNot Nothing))
 
             Assert.Equal("on", FHEM.Reading("state"))
@@ -34,12 +30,12 @@ Public Class FHEMLinkTests
     Public Sub Link_SendsQueuedReadings_AndShowsLog()
         Using FHEM As New FHEMStandIn
             Dim LogShown As Boolean = False
-            Assert.True(UI.Run(Sub() MainWindow().Show(),
+            Assert.True(UI.Run(Sub() UI.MainWindow().Show(),
                 Function()
                     If Connected() AndAlso Funktionen.FHEM_SET_Arraylist.Count = 0 AndAlso FHEM.Reading("test_reading") Is Nothing Then
                         Funktionen.FHEM_SET("test_reading", "1+1 = 2")
                     End If
-                    LogShown = MainWindow().TextBox_Log.Text.Contains("setreading WinConnect.PC test_reading 1+1 = 2")
+                    LogShown = UI.MainWindow().TextBox_Log.Text.Contains("setreading WinConnect.PC test_reading 1+1 = 2")
                     Return FHEM.Reading("test_reading") = "1+1 = 2" AndAlso LogShown
                 End Function))
         End Using
@@ -51,10 +47,10 @@ Public Class FHEMLinkTests
         Using FHEM As New FHEMStandIn
             Dim Report As String = ""
             Dim Refreshed As String = ""
-            Assert.True(UI.Run(Sub() MainWindow().Show(),
+            Assert.True(UI.Run(Sub() UI.MainWindow().Show(),
                 Function()
                     If Report = "" AndAlso Connected() AndAlso Funktionen.FHEM_SET_Arraylist.Count = 0 AndAlso Not Funktionen.FHEM_SendIsRunning Then
-                        MainWindow().B_Support.PerformClick()
+                        UI.MainWindow().B_Support.PerformClick()
                         Report = UI.OpenForm(Of Support).TB_Support_Text.Text
                         UI.OpenForm(Of Support).B_Support_Refresh.PerformClick()
                         Refreshed = UI.OpenForm(Of Support).TB_Support_Text.Text
@@ -80,7 +76,7 @@ Public Class FHEMLinkTests
         Using Restarted As New FHEMStandIn
             Funktionen.FHEM_Port = FHEM.Port.ToString
             Dim Stage As Integer = 0
-            Assert.True(UI.Run(Sub() MainWindow().Show(),
+            Assert.True(UI.Run(Sub() UI.MainWindow().Show(),
                 Function()
                     Select Case Stage
                         Case 0
@@ -93,7 +89,7 @@ Public Class FHEMLinkTests
                             End If
                         Case 1
                             Assert.False(Funktionen.FHEM_IsConnected)
-                            Assert.StartsWith("nicht verbunden", MainWindow().L_FHEM_State.Text)
+                            Assert.StartsWith("nicht verbunden", UI.MainWindow().L_FHEM_State.Text)
                             If (Date.Now - Failed).TotalSeconds > 3 Then
                                 Funktionen.FHEM_LastConnectErrorDate = Date.Now.AddSeconds(-60)
                                 Stage = 2
@@ -112,13 +108,13 @@ Public Class FHEMLinkTests
             Funktionen.Registry_Write_Value_User(Funktionen.WinControl_Const_RegistryPath, "FHEM_Benutzername", "fhem")
             Funktionen.Registry_Write_Value_User(Funktionen.WinControl_Const_RegistryPath, "FHEM_Benutzerkennwort", Funktionen.Daten_Verschlüsseln("falsch"))
             Dim Corrected As Boolean = False
-            Assert.True(UI.Run(Sub() MainWindow().Show(),
+            Assert.True(UI.Run(Sub() UI.MainWindow().Show(),
                 Function()
                     If Not Corrected AndAlso Funktionen.FHEM_LastConnectErrorDate > Date.Now.AddMinutes(-1) Then
                         Assert.False(Funktionen.FHEM_IsConnected)
                         Assert.Null(FHEM.Reading("state"))
-                        MainWindow().TextBox_FHEM_Benutzerkennwort.Text = "richtig"
-                        MainWindow().B_FHEM_Speichern.PerformClick()
+                        UI.MainWindow().TextBox_FHEM_Benutzerkennwort.Text = "richtig"
+                        UI.MainWindow().B_FHEM_Speichern.PerformClick()
                         Corrected = True
                     End If
                     Return Corrected AndAlso Connected() AndAlso FHEM.Reading("state") = "on"
@@ -130,10 +126,10 @@ Public Class FHEMLinkTests
     Public Sub Password_RoundTripThroughRegistry()
         Using FHEM As New FHEMStandIn
             UI.Run(Sub()
-                       MainWindow().Show()
-                       MainWindow().TextBox_FHEM_Benutzername.Text = "fhem"
-                       MainWindow().TextBox_FHEM_Benutzerkennwort.Text = "ä geheim+1"
-                       MainWindow().B_FHEM_Speichern.PerformClick()
+                       UI.MainWindow().Show()
+                       UI.MainWindow().TextBox_FHEM_Benutzername.Text = "fhem"
+                       UI.MainWindow().TextBox_FHEM_Benutzerkennwort.Text = "ä geheim+1"
+                       UI.MainWindow().B_FHEM_Speichern.PerformClick()
                    End Sub, Function() True)
             Dim Stored As String = Funktionen.RegistryUserReadValue(Funktionen.WinControl_Const_RegistryPath, "FHEM_Benutzerkennwort")
             Assert.NotEqual("", Stored)
@@ -141,8 +137,8 @@ Public Class FHEMLinkTests
 
             Funktionen.FHEM_Benutzerkennwort = ""
             Dim Shown As String = ""
-            UI.Run(Sub() MainWindow().Show(), Function()
-                                                   Shown = MainWindow().TextBox_FHEM_Benutzerkennwort.Text
+            UI.Run(Sub() UI.MainWindow().Show(), Function()
+                                                   Shown = UI.MainWindow().TextBox_FHEM_Benutzerkennwort.Text
                                                    Return True
                                                End Function)
             Assert.Equal("ä geheim+1", Funktionen.FHEM_Benutzerkennwort)

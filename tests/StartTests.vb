@@ -27,10 +27,7 @@ Public Class StartTests
     Public Sub Licence_Agree_StoresEULAAndGoesOn()
         UI.ClearSettings()
         Using Program As Process = UI.StartProgram("")
-            Dim Button As String = UI.WaitForWindow("^Stimme zu$")
-            Assert.NotEqual("", Button)
-
-            UI.Xdotool("mousemove --window " & Button & " 10 10 click 1")
+            Assert.True(UI.ClickWindow("^Stimme zu$"))
 
             Assert.NotEqual("", UI.WaitForWindow("^FHEM WinConnect$"))
             Assert.False(Program.HasExited)
@@ -43,10 +40,7 @@ Public Class StartTests
     Public Sub Licence_Decline_StoresEULAAndEnds()
         UI.ClearSettings()
         Using Program As Process = UI.StartProgram("")
-            Dim Button As String = UI.WaitForWindow("^Ablehnen$")
-            Assert.NotEqual("", Button)
-
-            UI.Xdotool("mousemove --window " & Button & " 10 10 click 1")
+            Assert.True(UI.ClickWindow("^Ablehnen$"))
 
             Assert.True(Program.WaitForExit(15000))
         End Using
@@ -58,10 +52,7 @@ Public Class StartTests
         UI.ClearSettings()
         Funktionen.Registry_Write_Value_User(Funktionen.WinControl_Const_RegistryPath, "EULA", "1")
         Using Program As Process = UI.StartProgram("")
-            Dim Button As String = UI.WaitForWindow("^Beenden$")
-            Assert.NotEqual("", Button)
-
-            UI.Xdotool("mousemove --window " & Button & " 10 10 click 1")
+            Assert.True(UI.ClickWindow("^Beenden$"))
 
             Assert.True(Program.WaitForExit(15000))
         End Using

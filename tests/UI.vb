@@ -79,6 +79,11 @@ Public Module UI
         Return Done
     End Function
 
+    ''' <summary>The main window's default instance, as the program's own code reaches it.</summary>
+    Public Function MainWindow() As Form1
+        Return Global.WinControl.My.MyProject.Forms.Form1
+    End Function
+
     ''' <summary>The first open form of type T, or Nothing.</summary>
     Public Function OpenForm(Of T As Form)() As T
         Return Application.OpenForms.OfType(Of T).FirstOrDefault
@@ -116,6 +121,14 @@ Public Module UI
             Seed.WaitForExit()
         End Using
     End Sub
+
+    ''' <summary>Clicks the X window with this title (a button's title is its text); False if none shows.</summary>
+    Public Function ClickWindow(ByVal Title As String) As Boolean
+        Dim Window As String = WaitForWindow(Title)
+        If Window = "" Then Return False
+        Xdotool("mousemove --window " & Window & " 10 10 click 1")
+        Return True
+    End Function
 
     ''' <summary>Removes the program's settings, as on a PC where it never ran.</summary>
     Public Sub ClearSettings()
