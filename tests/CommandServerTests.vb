@@ -34,21 +34,19 @@ Public Class CommandServerTests
 
     <Fact>
     Public Sub Dispatch_BothRequestForms_UnknownAndMalformed()
-        UI.Run(Sub()
-                   Assert.True(UI.MainWindow().Server_Dispatch("/fhem/user_aktividletime=30"))
-                   Assert.Equal(30, Funktionen.UserAktiv_aktividletime)
-                   Assert.False(UI.MainWindow().Server_Dispatch("/fhem/user_aktividletime=abc"))
-                   Assert.Equal(30, Funktionen.UserAktiv_aktividletime)
-                   Assert.False(UI.MainWindow().Server_Dispatch("/fhem/nosuchcommand=1"))
+        Assert.True(Form1.Server_Dispatch("/fhem/user_aktividletime=30"))
+        Assert.Equal(30, Funktionen.UserAktiv_aktividletime)
+        Assert.False(Form1.Server_Dispatch("/fhem/user_aktividletime=abc"))
+        Assert.Equal(30, Funktionen.UserAktiv_aktividletime)
+        Assert.False(Form1.Server_Dispatch("/fhem/nosuchcommand=1"))
 
-                   Funktionen.WinControl_IsRunningAsService = True
-                   Try
-                       Assert.True(UI.MainWindow().Server_Dispatch("/FHEM/SERVICECONFIGWRITE type_service_file service"))
-                   Finally
-                       Funktionen.WinControl_IsRunningAsService = False
-                   End Try
-                   Assert.Equal("service", Funktionen.RegistryReadValue(Funktionen.WinControl_Const_RegistryPath, "type_service_file"))
-               End Sub, Function() True)
+        Funktionen.WinControl_IsRunningAsService = True
+        Try
+            Assert.True(Form1.Server_Dispatch("/FHEM/SERVICECONFIGWRITE type_service_file service"))
+        Finally
+            Funktionen.WinControl_IsRunningAsService = False
+        End Try
+        Assert.Equal("service", Funktionen.RegistryReadValue(Funktionen.WinControl_Const_RegistryPath, "type_service_file"))
     End Sub
 
 End Class
