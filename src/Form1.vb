@@ -42,6 +42,7 @@ Public Class Form1
         Wert = RegistryUserReadValue(WinControl_Const_RegistryPath, "picture_dir")
         If Wert <> "cannot read the string" Then Picture_Dir = Wert
 
+        Audio_Start()
         Server_Start()
         Timer_FHEM.Start()
     End Sub
@@ -69,6 +70,7 @@ Public Class Form1
         If FHEM_Timer_IsRunning Then Exit Sub
         FHEM_Timer_IsRunning = True
         Try
+            Audio_Check()
             FHEM_SendReadings()
             Notify_Show()
             Log_Show()
@@ -199,6 +201,42 @@ Public Class Form1
         End If
         Return CBool(Handler.Invoke(Nothing, If(Handler.GetParameters.Length = 2, {Anfrage, False}, {CObj(Anfrage)})))
     End Function
+
+    ''' <summary>Takes the default playback and recording devices from CoreAudio.</summary>
+    Private Sub Audio_Start()
+        Try
+            Dim Devices As New MMDeviceEnumerator
+            Audio_Device = Devices.GetDefaultAudioEndpoint(EDataFlow.eRender, ERole.eMultimedia)
+            Audio_DeviceName = Audio_Device.FriendlyName
+            Audio_IsAvailable = True
+            Microphone_Device = Devices.GetDefaultAudioEndpoint(EDataFlow.eCapture, ERole.eMultimedia)
+            Microphone_DeviceName = Microphone_Device.FriendlyName
+            Microphone_IsAvailable = True
+        Catch ex As Exception
+            Log_Write(Log_Const_AUDIO, "ERROR = " & ex.Message, True)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Reads volume, mute and the peak levels of the devices and reports what changed. Sound
+    ''' counts as off after 5 silent checks in a row, so that a pause in playing does not count.
+    ''' </summary>
+    Private Sub Audio_Check()
+        If Audio_IsAvailable Then
+            Audio_Volume = CInt(Audio_Device.AudioEndpointVolume.MasterVolumeLevelScalar * 100).ToString
+            Audio_Mute = If(Audio_Device.AudioEndpointVolume.Mute, "on", "off")
+            If Audio_Device.AudioMeterInformation.MasterPeakValue > 0 Then
+                Audio_Off_Count = 0
+                Audio_IsSoundDetect = "on"
+            Else
+                Audio_Off_Count = Audio_Off_Count + 1
+                If Audio_Off_Count >= 5 Then Audio_IsSoundDetect = "off"
+            End If
+        End If
+        If Microphone_IsAvailable Then Microphone_Detect = Microphone_Device.AudioMeterInformation.MasterPeakValue > 0
+        Audio_Readings()
+        Microphone_Readings()
+    End Sub
 
     ''' <summary>Shows what notifymsg and messagebox left in the registry, then clears it.</summary>
     Private Sub Notify_Show()

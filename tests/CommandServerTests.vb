@@ -26,6 +26,26 @@ Public Class CommandServerTests
     End Sub
 
     <Fact>
+    Public Sub Server_SetVolumeAndMute_ChangeTheReadings()
+        Using FHEM As New FHEMStandIn
+            Dim Sent As Boolean = False
+            Assert.True(UI.Run(Sub() UI.MainWindow().Show(),
+                Function()
+                    If Not Sent AndAlso Funktionen.WinControl_Server_IsStarted Then
+                        Using Client As New Net.WebClient
+                            Client.DownloadString("http://127.0.0.1:8183/fhem/setVolume=40")
+                            Client.DownloadString("http://127.0.0.1:8183/fhem/setVolumeMute=ON")
+                        End Using
+                        Sent = True
+                    End If
+                    Return FHEM.Reading("volume") = "40" AndAlso FHEM.Reading("mute") = "on"
+                End Function))
+            Assert.Equal("Lautsprecher", FHEM.Reading("audio_devicename"))
+            Assert.Equal("Mikrofon", FHEM.Reading("microphone_devicename"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Server_AllowsOnlyTheFHEMAddress()
         Funktionen.FHEM_IPAdresse = "127.0.0.1"
         Assert.True(Funktionen.FHEM_IsAllowdServer("127.0.0.1"))

@@ -39,6 +39,10 @@ Public Class FHEMStandIn
         Funktionen.FHEM_Benutzername = ""
         Funktionen.FHEM_Benutzerkennwort = ""
         Funktionen.WinControl_IsCloseing = False
+        Funktionen.Audio_Reading_DeviceName = ""
+        Funktionen.Audio_Reading_Volume = ""
+        Funktionen.Audio_Reading_Mute = ""
+        Funktionen.Microphone_Reading_DeviceName = ""
     End Sub
 
     ''' <summary>Sends an FHEM command as the web interface takes it and returns the answer.</summary>

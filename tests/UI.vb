@@ -74,7 +74,8 @@ Public Module UI
                 Starter.Start()
                 Tick.Start()
             End Sub))
-        Finished.WaitOne()
+        ' The program's own waits (a request to FHEM, a reconnect) may keep the run open a while.
+        If Not Finished.WaitOne(TimeoutMs + 90000) Then Throw New TimeoutException("the program did not return to its message loop")
         If Failure IsNot Nothing Then Throw New Exception("UI failure", Failure)
         Return Done
     End Function
