@@ -14,9 +14,7 @@ Public Class CommandServerTests
             Assert.True(UI.Run(Sub() UI.MainWindow().Show(),
                 Function()
                     If Not Sent AndAlso Funktionen.WinControl_Server_IsStarted Then
-                        Using Client As New Net.WebClient
-                            Client.DownloadString("http://127.0.0.1:8183/fhem/commandhide=WinConnect.PC%20commandhide%20touch%20" & Marker)
-                        End Using
+                        Send("/fhem/commandhide=WinConnect.PC%20commandhide%20touch%20" & Marker)
                         Sent = True
                     End If
                     Return IO.File.Exists(Marker) AndAlso FHEM.Reading("last_command") = "touch " & Marker
@@ -32,16 +30,61 @@ Public Class CommandServerTests
             Assert.True(UI.Run(Sub() UI.MainWindow().Show(),
                 Function()
                     If Not Sent AndAlso Funktionen.WinControl_Server_IsStarted Then
-                        Using Client As New Net.WebClient
-                            Client.DownloadString("http://127.0.0.1:8183/fhem/setVolume=40")
-                            Client.DownloadString("http://127.0.0.1:8183/fhem/setVolumeMute=ON")
-                        End Using
+                        Send("/fhem/setVolume=40")
+                        Send("/fhem/setVolumeMute=ON")
                         Sent = True
                     End If
                     Return FHEM.Reading("volume") = "40" AndAlso FHEM.Reading("mute") = "on"
                 End Function))
             Assert.Equal("Lautsprecher", FHEM.Reading("audio_devicename"))
             Assert.Equal("Mikrofon", FHEM.Reading("microphone_devicename"))
+        End Using
+    End Sub
+
+    Private Shared Sub Send(ByVal Request As String)
+        Using Client As New Net.WebClient
+            Client.DownloadString("http://127.0.0.1:8183" & Request)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Server_NotifyAndMessagebox_AreShown()
+        Using FHEM As New FHEMStandIn
+            Dim Sent As Boolean = False
+            Dim BoxShown As Boolean = False
+            Assert.True(UI.Run(Sub() UI.MainWindow().Show(),
+                Function()
+                    If Not Sent AndAlso Funktionen.WinControl_Server_IsStarted Then
+                        Funktionen.notify_Showed = False
+                        Send("/fhem/notifymsg=WinConnect.PC%20notifymsg%20Hallo%20Welt")
+                        Send("/fhem/messagebox=WinConnect.PC%20messagebox%20Hallo%20Box")
+                        Sent = True
+                    End If
+                    For Each Box As Form In Application.OpenForms.Cast(Of Form).Where(Function(F) F.Text = "FHEM").ToList
+                        BoxShown = True
+                        Box.Close()
+                    Next
+                    Return BoxShown AndAlso Funktionen.notify_Showed AndAlso UI.MainWindow().TextBox_Log.Text.Contains("NOTIFY: Hallo Welt")
+                End Function))
+            Assert.Equal("", Funktionen.RegistryUserReadValue_GUI(Funktionen.WinControl_Const_RegistryPath, "messageboxtext"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Server_ScreenThenPowerstate_SendsStatusAgain()
+        Using FHEM As New FHEMStandIn
+            Dim Sent As Boolean = False
+            Assert.True(UI.Run(Sub() UI.MainWindow().Show(),
+                Function()
+                    If Not Sent AndAlso FHEM.Reading("state") = "on" AndAlso Funktionen.FHEM_SET_Arraylist.Count = 0 Then
+                        FHEM.Command("setreading WinConnect.PC state off")
+                        ' Without user32.dll the screen command ends in its own error handling.
+                        Send("/fhem/setScreen=OFF")
+                        Send("/fhem/powerstate=;statusrequest;0")
+                        Sent = True
+                    End If
+                    Return Sent AndAlso FHEM.Reading("state") = "on"
+                End Function))
         End Using
     End Sub
 
