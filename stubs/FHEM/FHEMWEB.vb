@@ -29,7 +29,6 @@ Module FHEMWEB
 
         Dim Listener As New HttpListener
         Listener.Prefixes.Add("http://127.0.0.1:" & Args(0) & "/")
-        If User <> "" Then Listener.AuthenticationSchemes = AuthenticationSchemes.Basic
         Listener.Start()
         Console.WriteLine("FHEMWEB on 127.0.0.1:" & Args(0) & ", device " & Device)
 
@@ -81,9 +80,14 @@ Module FHEMWEB
         Context.Response.Close()
     End Sub
 
+    ''' <summary>
+    ''' Checks the request's basic authentication header itself: Mono's HttpListener, set to Basic,
+    ''' stops taking requests when several clients log in at once (seen here).
+    ''' </summary>
     Private Function Authorized(ByVal Context As HttpListenerContext) As Boolean
-        Dim Identity = TryCast(Context.User?.Identity, HttpListenerBasicIdentity)
-        Return Identity IsNot Nothing AndAlso Identity.Name = User AndAlso Identity.Password = Password
+        Dim Header As String = If(Context.Request.Headers("Authorization"), "")
+        If Not Header.StartsWith("Basic ") Then Return False
+        Return Encoding.UTF8.GetString(Convert.FromBase64String(Header.Substring(6))) = User & ":" & Password
     End Function
 
     ''' <summary>Runs one FHEM command and returns FHEM's answer ("" for success).</summary>
