@@ -1,6 +1,7 @@
 ' Stand-in for the machine values that Windows keeps under HKEY_LOCAL_MACHINE: writes the OS, CPU,
 ' BIOS and .NET release values that the program reads into Mono's registry, taken from this
-' machine where Linux has them (/etc/os-release, the kernel, /proc/cpuinfo, /sys/class/dmi/id).
+' machine where Linux has them (/etc/os-release, the kernel, /proc/cpuinfo, /sys/class/dmi/id),
+' and one service entry.
 Imports System.IO
 Imports Microsoft.Win32
 
@@ -48,6 +49,11 @@ Module RegistrySeed
         ' 528040 is the release number of .NET Framework 4.8, the framework the program is built for.
         Using Key As RegistryKey = Registry.LocalMachine.CreateSubKey("SOFTWARE\Microsoft\NET Framework Setup\NDP\v4\Full")
             Key.SetValue("Release", 528040)
+        End Using
+        ' A service as Windows registers it, for the service stand-in: the FHEM stand-in's program.
+        Using Key As RegistryKey = Registry.LocalMachine.CreateSubKey("SYSTEM\CurrentControlSet\Services\FHEM")
+            Key.SetValue("DisplayName", "FHEM")
+            Key.SetValue("ImagePath", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "FHEM.exe") & """")
         End Using
         Console.WriteLine("HKLM values seeded")
     End Sub
