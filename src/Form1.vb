@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Main window: joins the parts of Funktionen. Its FHEM timer keeps the link to the FHEM server,
-''' sends the queued readings and shows the log.
+''' runs the periodic checks, sends the queued readings and shows the log.
 ''' </summary>
 Public Class Form1
 
@@ -8,6 +8,9 @@ Public Class Form1
     Private FHEM_LastConnectCheckDate As Date = DateTime.Now
     Private Shared Server As Net.HttpListener
     Private Shared Server_Context As Threading.SynchronizationContext
+    Private Performance_Clean As Boolean = True
+    Private Performance_NextCheck As Date
+    Private Check_Errors As New Dictionary(Of String, String)
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         NotifyIcon1.Icon = My.Resources.fhem_disconnected
@@ -49,7 +52,7 @@ Public Class Form1
 
     ''' <summary>
     ''' Checks the connection every 60 s and reconnects 60 s after an error; once connected, sends
-    ''' the status, then the queued readings.
+    ''' the status, runs the periodic checks, then sends the queued readings.
     ''' The reconnect stays outside the guard: FHEM_GET_SendToFHEM waits, pumping messages, until
     ''' this timer has connected again.
     ''' </summary>
@@ -71,12 +74,92 @@ Public Class Form1
         FHEM_Timer_IsRunning = True
         Try
             Audio_Check()
+            If FHEM_IsConnected Then Monitoring_Check()
             FHEM_SendReadings()
             Notify_Show()
             Log_Show()
         Finally
             FHEM_Timer_IsRunning = False
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The periodic checks that report the PC's state, once per tick, each at the pace of its own
+    ''' dates and intervals: Check_Performance first Performance_Interval ms after a reset, then
+    ''' every Performance_Reg_Interval ms; Core Temp every 10 s; memory and uptime every 60 s.
+    ''' </summary>
+    Private Sub Monitoring_Check()
+        UserAktiv_Check()
+        Check_Run("Check_Services", Sub() Check_Services(False))
+        Check_Run("Check_Process", Sub() Check_Process(False))
+        If Performance_Reset Then
+            Performance_Reset = False
+            Performance_Clean = True
+            Performance_NextCheck = DateTime.Now.AddMilliseconds(Performance_Interval)
+        End If
+        If DateTime.Now >= Performance_NextCheck Then
+            Performance_NextCheck = DateTime.Now.AddMilliseconds(Performance_Reg_Interval)
+            Check_Run("Check_Performance", Sub() Check_Performance(Performance_Clean))
+            Performance_Clean = False
+        End If
+        Check_Run("Check_Battery", AddressOf Check_Battery)
+        Check_Run("Check_Printer", AddressOf Check_Printer)
+        Check_Run("Check_Filesystem", AddressOf Check_Filesystem)
+        Check_Run("Check_DriveInfo", AddressOf Check_DriveInfo)
+        If DateDiff(DateInterval.Second, CoreTemp_LastCheck, DateTime.Now) >= 10 Then Check_Run("Check_CoreTemp", AddressOf Check_CoreTemp)
+
+        Dim Brightness As Integer = GetBrightness()
+        If Brightness <> Brightness_Value Then
+            Brightness_Value = Brightness
+            FHEM_SET("brightness", Brightness)
+        End If
+
+        If DateDiff(DateInterval.Second, Memory_LastCheck, DateTime.Now) >= 60 Then
+            Memory_LastCheck = DateTime.Now
+            Dim Available As String = Convert.ToInt32(My.Computer.Info.AvailablePhysicalMemory / 1024 / 1024).ToString
+            If Available <> Memory_Avalible Then
+                Memory_Avalible = Available
+                FHEM_SET("memory_available", Format(CInt(Memory_Avalible), "###,###,##0"))
+            End If
+            Dim RunTime As TimeSpan = TimeSpan.FromMilliseconds(Environment.TickCount And Integer.MaxValue)
+            If OS_RunTime_Tage <> RunTime.Days.ToString Then
+                OS_RunTime_Tage = RunTime.Days.ToString
+                FHEM_SET("os_RunTime_Tage", OS_RunTime_Tage)
+            End If
+            If OS_RunTime_Stunden <> RunTime.Hours.ToString Then
+                OS_RunTime_Stunden = RunTime.Hours.ToString
+                FHEM_SET("os_RunTime_Stunden", OS_RunTime_Stunden)
+            End If
+            If OS_RunTime_Minute <> RunTime.Minutes.ToString Then
+                OS_RunTime_Minute = RunTime.Minutes.ToString
+                FHEM_SET("os_RunTime_Minute", OS_RunTime_Minute)
+            End If
+        End If
+    End Sub
+
+    ''' <summary>Runs one check; its error is logged once, not again on every tick while it lasts.</summary>
+    Private Sub Check_Run(ByVal Name As String, ByVal Check As Action)
+        Try
+            Check()
+            Check_Errors.Remove(Name)
+        Catch ex As Exception
+            If Check_Errors.ContainsKey(Name) AndAlso Check_Errors(Name) = ex.Message Then Exit Sub
+            Check_Errors(Name) = ex.Message
+            Log_Write(Log_Const_Modul, Name & " ERROR = " & ex.Message, True)
+        End Try
+    End Sub
+
+    ''' <summary>The user counts as active until the mouse has not moved for UserAktiv_aktividletime seconds.</summary>
+    Private Sub UserAktiv_Check()
+        If Cursor.Position <> UserAktiv_Mouse_LastPosition Then
+            UserAktiv_Mouse_LastPosition = Cursor.Position
+            UserAktiv_Benutzer_LastDate = DateTime.Now
+        End If
+        Dim Aktiv As String = LCase(DateDiff(DateInterval.Second, UserAktiv_Benutzer_LastDate, DateTime.Now) < UserAktiv_aktividletime)
+        If Aktiv <> UserAktiv_Benutzer_Aktiv Then
+            UserAktiv_Benutzer_Aktiv = Aktiv
+            FHEM_SET("user_aktiv", Aktiv)
+        End If
     End Sub
 
     Private Sub FHEM_Connect()

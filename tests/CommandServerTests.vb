@@ -14,7 +14,7 @@ Public Class CommandServerTests
             Assert.True(UI.Run(Sub() UI.MainWindow().Show(),
                 Function()
                     If Not Sent AndAlso Funktionen.WinControl_Server_IsStarted Then
-                        Send("/fhem/commandhide=WinConnect.PC%20commandhide%20touch%20" & Marker)
+                        UI.Send("/fhem/commandhide=WinConnect.PC%20commandhide%20touch%20" & Marker)
                         Sent = True
                     End If
                     Return IO.File.Exists(Marker) AndAlso FHEM.Reading("last_command") = "touch " & Marker
@@ -30,20 +30,14 @@ Public Class CommandServerTests
             Assert.True(UI.Run(Sub() UI.MainWindow().Show(),
                 Function()
                     If Not Sent AndAlso Funktionen.WinControl_Server_IsStarted Then
-                        Send("/fhem/setVolume=40")
-                        Send("/fhem/setVolumeMute=ON")
+                        UI.Send("/fhem/setVolume=40")
+                        UI.Send("/fhem/setVolumeMute=ON")
                         Sent = True
                     End If
                     Return FHEM.Reading("volume") = "40" AndAlso FHEM.Reading("mute") = "on"
                 End Function))
             Assert.Equal("Lautsprecher", FHEM.Reading("audio_devicename"))
             Assert.Equal("Mikrofon", FHEM.Reading("microphone_devicename"))
-        End Using
-    End Sub
-
-    Private Shared Sub Send(ByVal Request As String)
-        Using Client As New Net.WebClient
-            Client.DownloadString("http://127.0.0.1:8183" & Request)
         End Using
     End Sub
 
@@ -56,8 +50,8 @@ Public Class CommandServerTests
                 Function()
                     If Not Sent AndAlso Funktionen.WinControl_Server_IsStarted Then
                         Funktionen.notify_Showed = False
-                        Send("/fhem/notifymsg=WinConnect.PC%20notifymsg%20Hallo%20Welt")
-                        Send("/fhem/messagebox=WinConnect.PC%20messagebox%20Hallo%20Box")
+                        UI.Send("/fhem/notifymsg=WinConnect.PC%20notifymsg%20Hallo%20Welt")
+                        UI.Send("/fhem/messagebox=WinConnect.PC%20messagebox%20Hallo%20Box")
                         Sent = True
                     End If
                     For Each Box As Form In Application.OpenForms.Cast(Of Form).Where(Function(F) F.Text = "FHEM").ToList
@@ -79,8 +73,8 @@ Public Class CommandServerTests
                     If Not Sent AndAlso FHEM.Reading("state") = "on" AndAlso Funktionen.FHEM_SET_Arraylist.Count = 0 Then
                         FHEM.Command("setreading WinConnect.PC state off")
                         ' Without user32.dll the screen command ends in its own error handling.
-                        Send("/fhem/setScreen=OFF")
-                        Send("/fhem/powerstate=;statusrequest;0")
+                        UI.Send("/fhem/setScreen=OFF")
+                        UI.Send("/fhem/powerstate=;statusrequest;0")
                         Sent = True
                     End If
                     Return Sent AndAlso FHEM.Reading("state") = "on"

@@ -24,6 +24,12 @@ Public Class FHEMStandIn
         If User <> "" Then Arguments &= " " & User & " " & Password
         Server = Process.Start(New ProcessStartInfo("mono", Arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Server.StandardOutput.ReadLine()
+        ' What the stand-in prints is read on, so that it never waits on a full pipe.
+        Dim Reader As New Threading.Thread(Sub()
+                                               Do While Server.StandardOutput.ReadLine() IsNot Nothing
+                                               Loop
+                                           End Sub) With {.IsBackground = True}
+        Reader.Start()
 
         Funktionen.FHEM_IPAdresse = "127.0.0.1"
         Funktionen.FHEM_Port = Port.ToString
@@ -43,6 +49,16 @@ Public Class FHEMStandIn
         Funktionen.Audio_Reading_Volume = ""
         Funktionen.Audio_Reading_Mute = ""
         Funktionen.Microphone_Reading_DeviceName = ""
+        Funktionen.UserAktiv_Benutzer_Aktiv = ""
+        Funktionen.FileChange_LastDate = Date.MinValue
+        Funktionen.FileChange_FullName = ""
+        Funktionen.FileChange_Name = ""
+        Funktionen.Check_DriveInfo_Firststart = True
+        Funktionen.DriveInfoChange_LastDate = Date.MinValue
+        Funktionen.DriveInfoChange_SendInfo.Clear()
+        Funktionen.CoreTemp_LastCheck = Date.MinValue
+        Funktionen.CoreTemp_State = ""
+        Funktionen.CoreTemp_name = ""
     End Sub
 
     ''' <summary>Sends an FHEM command as the web interface takes it and returns the answer.</summary>

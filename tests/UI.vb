@@ -131,6 +131,17 @@ Public Module UI
         Return True
     End Function
 
+    ''' <summary>Sends a request to the program's command server as FHEM does.</summary>
+    Public Sub Send(ByVal Request As String)
+        ' As it stands: FHEM's requests hold characters (a lone %) that a URI class would escape.
+        Using Client As New Net.Sockets.TcpClient("127.0.0.1", 8183), Stream As Net.Sockets.NetworkStream = Client.GetStream
+            Dim Bytes As Byte() = Text.Encoding.UTF8.GetBytes("GET " & Request & " HTTP/1.1" & vbCrLf & "Host: 127.0.0.1" & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
+            Stream.Write(Bytes, 0, Bytes.Length)
+            Dim Answer As New IO.StreamReader(Stream)
+            Answer.ReadToEnd()
+        End Using
+    End Sub
+
     ''' <summary>Removes the program's settings, as on a PC where it never ran.</summary>
     Public Sub ClearSettings()
         Registry.CurrentUser.DeleteSubKeyTree(Funktionen.WinControl_Const_RegistryPath, False)
