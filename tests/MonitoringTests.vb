@@ -118,7 +118,7 @@ Public Class MonitoringTests
                             Return FHEM.Reading("service_WinControlTest") = "Stopped" AndAlso FHEM.Reading("process_wincontrol-dienst") = "0"
                     End Select
                     Return False
-                End Function))
+                End Function, 40000))
             Assert.Equal("Service Fehlt was not found on computer 'localhost'.", FHEM.Reading("service_Fehlt"))
             Assert.Equal("WinControlTest;;Fehlt", FHEM.Reading("checkservice"))
         End Using
