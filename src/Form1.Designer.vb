@@ -32,6 +32,7 @@ Partial Class Form1
         Me.B_FHEM_Speichern = New System.Windows.Forms.Button()
         Me.B_Support = New System.Windows.Forms.Button()
         Me.B_Exit = New System.Windows.Forms.Button()
+        Me.B_WMI = New System.Windows.Forms.Button()
         Me.NotifyIcon1 = New System.Windows.Forms.NotifyIcon(Me.components)
         Me.Timer_FHEM = New System.Windows.Forms.Timer(Me.components)
         Me.TextBox_Log = New System.Windows.Forms.TextBox()
@@ -124,6 +125,15 @@ Partial Class Form1
         Me.B_Support.TabIndex = 7
         Me.B_Support.Text = "Support"
         Me.B_Support.UseVisualStyleBackColor = True
+        '
+        'B_WMI
+        '
+        Me.B_WMI.Location = New System.Drawing.Point(698, 250)
+        Me.B_WMI.Name = "B_WMI"
+        Me.B_WMI.Size = New System.Drawing.Size(75, 23)
+        Me.B_WMI.TabIndex = 9
+        Me.B_WMI.Text = "WMI"
+        Me.B_WMI.UseVisualStyleBackColor = True
         '
         'B_Exit
         '
@@ -294,6 +304,7 @@ Partial Class Form1
         Me.Controls.Add(Me.B_DEInstallWinControlSerivce)
         Me.Controls.Add(Me.GroupBox_FHEM)
         Me.Controls.Add(Me.B_Support)
+        Me.Controls.Add(Me.B_WMI)
         Me.Controls.Add(Me.B_Exit)
         Me.Name = "Form1"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
@@ -333,6 +344,7 @@ Partial Class Form1
     Friend WithEvents TextBox_FHEM_Benutzerkennwort As System.Windows.Forms.TextBox
     Friend WithEvents B_FHEM_Speichern As System.Windows.Forms.Button
     Friend WithEvents B_Support As System.Windows.Forms.Button
+    Friend WithEvents B_WMI As System.Windows.Forms.Button
     Friend WithEvents B_Exit As System.Windows.Forms.Button
     Friend WithEvents NotifyIcon1 As System.Windows.Forms.NotifyIcon
     Friend WithEvents Timer_FHEM As System.Windows.Forms.Timer

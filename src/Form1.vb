@@ -11,6 +11,8 @@ Public Class Form1
     Private Performance_Clean As Boolean = True
     Private Performance_NextCheck As Date
     Private Check_Errors As New Dictionary(Of String, String)
+    Private Brightness_Reading As String = ""
+    Private WMI_IsLoading As Boolean = False
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         NotifyIcon1.Icon = My.Resources.fhem_disconnected
@@ -45,6 +47,7 @@ Public Class Form1
         Wert = RegistryUserReadValue(WinControl_Const_RegistryPath, "picture_dir")
         If Wert <> "cannot read the string" Then Picture_Dir = Wert
 
+        WMI_Load()
         Audio_Start()
         Server_Start()
         Timer_FHEM.Start()
@@ -107,10 +110,14 @@ Public Class Form1
         Check_Run("Check_Filesystem", AddressOf Check_Filesystem)
         Check_Run("Check_DriveInfo", AddressOf Check_DriveInfo)
         If DateDiff(DateInterval.Second, CoreTemp_LastCheck, DateTime.Now) >= 10 Then Check_Run("Check_CoreTemp", AddressOf Check_CoreTemp)
+        If WMI_Config_IsChanged Then WMI_Load()
+        Check_Run("Check_WMIQuery", AddressOf Check_WMIQuery)
 
+        ' Sent again after a statusrequest (Brightness_Value 0) and after setBrightness (which sets it).
         Dim Brightness As Integer = GetBrightness()
-        If Brightness <> Brightness_Value Then
+        If Brightness <> Brightness_Value OrElse Brightness.ToString <> Brightness_Reading Then
             Brightness_Value = Brightness
+            Brightness_Reading = Brightness.ToString
             FHEM_SET("brightness", Brightness)
         End If
 
@@ -348,6 +355,63 @@ Public Class Form1
         ' Connects again with the new login.
         FHEM_IsConnected = False
         FHEM_LastConnectErrorDate = DateTime.Now.AddDays(-1)
+    End Sub
+
+    ''' <summary>Fills the WMI list from the registry values "WMI_&lt;reading&gt;" ("on;scope;reading;property;class+where").</summary>
+    Private Sub WMI_Load()
+        WMI_Config_IsChanged = False
+        WMI_IsLoading = True
+        DGV_WMI.Rows.Clear()
+        Dim Key As Microsoft.Win32.RegistryKey = If(WinControl_Service_IsInstalled, Microsoft.Win32.Registry.LocalMachine, Microsoft.Win32.Registry.CurrentUser).OpenSubKey(WinControl_Const_RegistryPath)
+        If Key IsNot Nothing Then
+            For Each Name As String In Key.GetValueNames.Where(Function(N) N.StartsWith("WMI_"))
+                Dim Fields As String() = Key.GetValue(Name).ToString.Split(";"c)
+                If Fields.Length >= 5 Then DGV_WMI.Rows.Add({Fields(0).ToUpper = "TRUE", "", Fields(1), Fields(2), Fields(3), Fields(4)})
+            Next
+            Key.Close()
+        End If
+        WMI_IsLoading = False
+    End Sub
+
+    Private Sub WMI_Save(ByVal Row As DataGridViewRow)
+        Registry_Write_Value_User(WinControl_Const_RegistryPath, "WMI_" & Row.Cells("C_ReadingName").Value,
+                                  CBool(Row.Cells("C_Aktiv").EditedFormattedValue) & ";" & Row.Cells("C_Namespace").Value & ";" & Row.Cells("C_ReadingName").Value & ";" & Row.Cells("C_Property").Value & ";" & Row.Cells("C_Query").Value)
+    End Sub
+
+    ''' <summary>A row that the WMI window adds is kept, still off (once its values are in: Mono adds the row first).</summary>
+    Private Sub DGV_WMI_RowsAdded(sender As Object, e As DataGridViewRowsAddedEventArgs) Handles DGV_WMI.RowsAdded
+        Dim Row As DataGridViewRow = DGV_WMI.Rows(e.RowIndex)
+        If Not WMI_IsLoading Then BeginInvoke(New MethodInvoker(Sub() WMI_Save(Row)))
+    End Sub
+
+    ''' <summary>The user's click on a row's "on" box is kept at once.</summary>
+    Private Sub DGV_WMI_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles DGV_WMI.CellContentClick
+        If e.RowIndex >= 0 AndAlso DGV_WMI.Columns(e.ColumnIndex) Is C_Aktiv Then
+            DGV_WMI.EndEdit()
+            WMI_Save(DGV_WMI.Rows(e.RowIndex))
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' A row that the user deleted leaves the registry, through the service where it is installed
+    ''' (Mono removes the row without UserDeletingRow: the values left without a row go).
+    ''' </summary>
+    Private Sub DGV_WMI_RowsRemoved(sender As Object, e As DataGridViewRowsRemovedEventArgs) Handles DGV_WMI.RowsRemoved
+        If WMI_IsLoading Then Exit Sub
+        Dim Kept As List(Of String) = DGV_WMI.Rows.Cast(Of DataGridViewRow).Select(Function(R) "WMI_" & CStr(R.Cells("C_ReadingName").Value)).ToList
+        Using Key As Microsoft.Win32.RegistryKey = If(WinControl_Service_IsInstalled, Microsoft.Win32.Registry.LocalMachine, Microsoft.Win32.Registry.CurrentUser).OpenSubKey(WinControl_Const_RegistryPath, Not WinControl_Service_IsInstalled)
+            For Each Name As String In Key.GetValueNames.Where(Function(N) N.StartsWith("WMI_") AndAlso Not Kept.Contains(N)).ToList
+                If WinControl_Service_IsInstalled Then
+                    Send_WinControl_Config_Delete(Name)
+                Else
+                    Key.DeleteValue(Name)
+                End If
+            Next
+        End Using
+    End Sub
+
+    Private Sub B_WMI_Click(sender As Object, e As EventArgs) Handles B_WMI.Click
+        WMIQuery.Show()
     End Sub
 
     Private Sub B_Support_Click(sender As Object, e As EventArgs) Handles B_Support.Click
