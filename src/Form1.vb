@@ -400,6 +400,7 @@ Public Class Form1
         If WMI_IsLoading Then Exit Sub
         Dim Kept As List(Of String) = DGV_WMI.Rows.Cast(Of DataGridViewRow).Select(Function(R) "WMI_" & CStr(R.Cells("C_ReadingName").Value)).ToList
         Using Key As Microsoft.Win32.RegistryKey = If(WinControl_Service_IsInstalled, Microsoft.Win32.Registry.LocalMachine, Microsoft.Win32.Registry.CurrentUser).OpenSubKey(WinControl_Const_RegistryPath, Not WinControl_Service_IsInstalled)
+            If Key Is Nothing Then Exit Sub
             For Each Name As String In Key.GetValueNames.Where(Function(N) N.StartsWith("WMI_") AndAlso Not Kept.Contains(N)).ToList
                 If WinControl_Service_IsInstalled Then
                     Send_WinControl_Config_Delete(Name)
