@@ -144,11 +144,10 @@ Public Class Form1
         End If
     End Sub
 
-    ''' <summary>Runs one check; its error is logged once, not again on every tick while it lasts.</summary>
+    ''' <summary>Runs one check; each error is logged once (a paced check passes between its runs).</summary>
     Private Sub Check_Run(ByVal Name As String, ByVal Check As Action)
         Try
             Check()
-            Check_Errors.Remove(Name)
         Catch ex As Exception
             If Check_Errors.ContainsKey(Name) AndAlso Check_Errors(Name) = ex.Message Then Exit Sub
             Check_Errors(Name) = ex.Message
@@ -394,10 +393,11 @@ Public Class Form1
 
     ''' <summary>
     ''' A row that the user deleted leaves the registry, through the service where it is installed
-    ''' (Mono removes the row without UserDeletingRow: the values left without a row go).
+    ''' (Mono removes the row without UserDeletingRow: the values left without a row go). The rows
+    ''' that go with the closing window stay.
     ''' </summary>
     Private Sub DGV_WMI_RowsRemoved(sender As Object, e As DataGridViewRowsRemovedEventArgs) Handles DGV_WMI.RowsRemoved
-        If WMI_IsLoading Then Exit Sub
+        If WMI_IsLoading OrElse Disposing Then Exit Sub
         Dim Kept As List(Of String) = DGV_WMI.Rows.Cast(Of DataGridViewRow).Select(Function(R) "WMI_" & CStr(R.Cells("C_ReadingName").Value)).ToList
         Using Key As Microsoft.Win32.RegistryKey = If(WinControl_Service_IsInstalled, Microsoft.Win32.Registry.LocalMachine, Microsoft.Win32.Registry.CurrentUser).OpenSubKey(WinControl_Const_RegistryPath, Not WinControl_Service_IsInstalled)
             If Key Is Nothing Then Exit Sub

@@ -106,9 +106,9 @@ Public Module UI
         End Using
     End Function
 
-    ''' <summary>The X window id of the first window with this title, waiting up to 20 s; "" if none.</summary>
-    Public Function WaitForWindow(ByVal Title As String) As String
-        For Attempt As Integer = 1 To 100
+    ''' <summary>The X window id of the first window with this title, looking Attempts times 200 ms apart (20 s); "" if none.</summary>
+    Public Function WaitForWindow(ByVal Title As String, Optional ByVal Attempts As Integer = 100) As String
+        For Attempt As Integer = 1 To Attempts
             Dim Found As String = Xdotool("search --onlyvisible --name """ & Title & """")
             If Found <> "" Then Return Found.Split(ControlChars.Lf)(0)
             Threading.Thread.Sleep(200)
@@ -124,8 +124,8 @@ Public Module UI
     End Sub
 
     ''' <summary>Clicks the X window with this title (a button's title is its text); False if none shows.</summary>
-    Public Function ClickWindow(ByVal Title As String) As Boolean
-        Dim Window As String = WaitForWindow(Title)
+    Public Function ClickWindow(ByVal Title As String, Optional ByVal Attempts As Integer = 100) As Boolean
+        Dim Window As String = WaitForWindow(Title, Attempts)
         If Window = "" Then Return False
         Xdotool("mousemove --window " & Window & " 10 10 click 1")
         Return True
