@@ -13,6 +13,7 @@ Public Class Form1
     Private Check_Errors As New Dictionary(Of String, String)
     Private Brightness_Reading As String = ""
     Private WMI_IsLoading As Boolean = False
+    Friend WithEvents STT_Engine As Speech.Recognition.SpeechRecognitionEngine
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         NotifyIcon1.Icon = My.Resources.fhem_disconnected
@@ -48,6 +49,7 @@ Public Class Form1
         If Wert <> "cannot read the string" Then Picture_Dir = Wert
 
         WMI_Load()
+        STT_Start()
         Audio_Start()
         Server_Start()
         Timer_FHEM.Start()
@@ -439,13 +441,83 @@ Public Class Form1
         End If
     End Sub
 
+    ''' <summary>Speaks with Google's voice for the language that follows "Google" in tts_language (as "Google de").</summary>
     Public Sub TTS_Google(ByVal Message As String)
+        Using Client As New Net.WebClient, Decoder As New NLayer.MpegFile(New IO.MemoryStream(Client.DownloadData(My.Settings.TTS_GoogleURL & "?ie=UTF-8&client=tw-ob&tl=" & Uri.EscapeDataString(TTS_Voice("Google")) & "&q=" & Uri.EscapeDataString(Message))))
+            Dim Samples(4095) As Single
+            Dim Pcm As New IO.MemoryStream
+            Dim Count As Integer = Decoder.ReadSamples(Samples, 0, Samples.Length)
+            Do While Count > 0
+                For I As Integer = 0 To Count - 1
+                    Pcm.Write(BitConverter.GetBytes(CShort(Math.Max(-1, Math.Min(1, Samples(I))) * 32767)), 0, 2)
+                Next
+                Count = Decoder.ReadSamples(Samples, 0, Samples.Length)
+            Loop
+            TTS_Play(Pcm.ToArray, Decoder.SampleRate, Decoder.Channels)
+        End Using
     End Sub
 
+    ''' <summary>Speaks with the AWS Polly voice that follows "Amazon" in tts_language (as "Amazon Hans"), in the region My.Settings.AWSRegion names.</summary>
     Public Sub TTS_Amazon(ByVal Message As String)
+        Dim Region As Amazon.RegionEndpoint = GetType(Amazon.RegionEndpoint).GetField(My.Settings.AWSRegion).GetValue(Nothing)
+        Using Polly As New Amazon.Polly.AmazonPollyClient(Region), Pcm As New IO.MemoryStream
+            Polly.SynthesizeSpeech(New Amazon.Polly.Model.SynthesizeSpeechRequest With {.Text = Message, .VoiceId = Amazon.Polly.VoiceId.FindValue(TTS_Voice("Amazon")), .OutputFormat = Amazon.Polly.OutputFormat.Pcm, .SampleRate = "16000"}).AudioStream.CopyTo(Pcm)
+            TTS_Play(Pcm.ToArray, 16000, 1)
+        End Using
     End Sub
 
+    ''' <summary>Speaks with the Microsoft voice that tts_language names where it is installed, else with the default voice.</summary>
     Public Sub TTS_Microsoft(ByVal Message As String)
+        Using Synthesizer As New Speech.Synthesis.SpeechSynthesizer
+            Dim Voice As String = RegistryUserReadValue(WinControl_Const_RegistryPath, "tts_language")
+            If Synthesizer.GetInstalledVoices.Any(Function(V) V.VoiceInfo.Name = Voice) Then Synthesizer.SelectVoice(Voice)
+            Synthesizer.SetOutputToDefaultAudioDevice()
+            Synthesizer.Speak(Message)
+        End Using
+    End Sub
+
+    ''' <summary>The voice or language that follows the service's name in tts_language.</summary>
+    Private Function TTS_Voice(ByVal Service As String) As String
+        Return RegistryUserReadValue(WinControl_Const_RegistryPath, "tts_language").Substring(Service.Length).Trim(" "c, "-"c, "_"c, ":"c)
+    End Function
+
+    ''' <summary>Plays 16-bit samples on the default audio device, as a WAV file.</summary>
+    Private Sub TTS_Play(ByVal Pcm As Byte(), ByVal Rate As Integer, ByVal Channels As Integer)
+        Using Wave As New IO.MemoryStream, Writer As New IO.BinaryWriter(Wave, System.Text.Encoding.ASCII)
+            Writer.Write("RIFF".ToCharArray) : Writer.Write(36 + Pcm.Length) : Writer.Write("WAVEfmt ".ToCharArray) : Writer.Write(16)
+            Writer.Write(CShort(1)) : Writer.Write(CShort(Channels)) : Writer.Write(Rate) : Writer.Write(Rate * Channels * 2) : Writer.Write(CShort(Channels * 2)) : Writer.Write(CShort(16))
+            Writer.Write("data".ToCharArray) : Writer.Write(Pcm.Length) : Writer.Write(Pcm)
+            My.Computer.Audio.Play(Wave.ToArray, AudioPlayMode.WaitToComplete)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Listens on the default microphone for the phrases of the speechcommands grammar, loaded
+    ''' again after each speechcommands.
+    ''' </summary>
+    Public Sub STT_Start()
+        If Not IO.File.Exists(spoken_filename) Then Exit Sub
+        Try
+            If STT_Engine Is Nothing Then
+                STT_Engine = New Speech.Recognition.SpeechRecognitionEngine(New Globalization.CultureInfo("de-DE"))
+                STT_Engine.SetInputToDefaultAudioDevice()
+            End If
+            STT_Engine.UnloadAllGrammars()
+            STT_Engine.LoadGrammar(New Speech.Recognition.Grammar(spoken_filename))
+            If Not spoken_aktiv Then STT_Engine.RecognizeAsync(Speech.Recognition.RecognizeMode.Multiple)
+            spoken_aktiv = True
+        Catch ex As Exception
+            Log_Write(Log_Const_SPEECH, "ERROR = " & ex.Message, True)
+        End Try
+    End Sub
+
+    ''' <summary>A phrase heard with at least spoken_quality percent confidence goes to FHEM as "spoken".</summary>
+    Private Sub STT_Engine_SpeechRecognized(sender As Object, e As Speech.Recognition.SpeechRecognizedEventArgs) Handles STT_Engine.SpeechRecognized
+        If e.Result.Confidence * 100 < spoken_quality Then Exit Sub
+        STT_LastMessage = e.Result.Text
+        STT_LastDate = DateTime.Now
+        Log_Write(Log_Const_SPEECH, e.Result.Text & " (" & Math.Round(e.Result.Confidence * 100) & "%)", True)
+        FHEM_SET("spoken", e.Result.Text)
     End Sub
 
 End Class

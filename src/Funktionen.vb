@@ -921,6 +921,7 @@ Public Class Funktionen
                 writer.WriteLine("</grammar>")
                 writer.Close()
             End If
+            Form1.STT_Start()
 
             If PreparsedCommand = "" Then
                 FHEM_GET_SendToFHEM("deletereading", "speechcommands")

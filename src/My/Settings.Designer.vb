@@ -91,6 +91,15 @@ Namespace My
                 Me("AWSRegion") = value
             End Set
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://translate.google.com/translate_tts")>  _
+        Public ReadOnly Property TTS_GoogleURL() As String
+            Get
+                Return CType(Me("TTS_GoogleURL"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
