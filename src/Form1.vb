@@ -79,6 +79,11 @@ Public Class Form1
         FHEM_Timer_IsRunning = True
         Try
             Audio_Check()
+            ' The service has updated itself: the user's program follows once its script is done.
+            If Not WinControl_IsRunningAsService AndAlso Not WinControl_IsRunningUpdate AndAlso IO.File.Exists(Application.StartupPath & "\update_wincontrol_service.cmd") Then
+                WinControl_IsRunningUpdate = True
+                FHEM_Update_Winconnect_GUI()
+            End If
             If FHEM_IsConnected Then Monitoring_Check()
             FHEM_SendReadings()
             Notify_Show()
@@ -411,6 +416,25 @@ Public Class Form1
                 End If
             Next
         End Using
+    End Sub
+
+    ''' <summary>Fetches the service program from the FHEM server and registers it with Windows' service manager.</summary>
+    Private Sub B_InstallWinControlSerivce_Click(sender As Object, e As EventArgs) Handles B_InstallWinControlSerivce.Click
+        If FHEM_GETWinconnectService() Then
+            Process_Start("sc.exe", "create WinControlService binPath= """ & Application.StartupPath & "\WinControlService.exe"" start= auto DisplayName= WinControlService", ProcessWindowStyle.Hidden)
+            Process_Start("sc.exe", "start WinControlService", ProcessWindowStyle.Hidden)
+        End If
+        start.WinControl_ServiceCheck()
+    End Sub
+
+    Private Sub B_DEInstallWinControlSerivce_Click(sender As Object, e As EventArgs) Handles B_DEInstallWinControlSerivce.Click
+        Process_Start("sc.exe", "stop WinControlService", ProcessWindowStyle.Hidden)
+        Process_Start("sc.exe", "delete WinControlService", ProcessWindowStyle.Hidden)
+        start.WinControl_ServiceCheck()
+    End Sub
+
+    Private Sub Form1_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
+        WinControl_IsGuiShow = Visible
     End Sub
 
     Private Sub B_WMI_Click(sender As Object, e As EventArgs) Handles B_WMI.Click

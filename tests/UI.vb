@@ -116,9 +116,9 @@ Public Module UI
         Return ""
     End Function
 
-    ''' <summary>Seeds the machine values of the registry (stubs/RegistrySeed).</summary>
-    Public Sub SeedRegistry()
-        Using Seed As Process = Process.Start(New ProcessStartInfo("mono", """" & IO.Path.Combine(FHEMStandIn.Stubs, "RegistrySeed.exe") & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+    ''' <summary>Seeds the machine values of the registry (stubs/RegistrySeed), with the user's port where given.</summary>
+    Public Sub SeedRegistry(Optional ByVal UserPort As String = "")
+        Using Seed As Process = Process.Start(New ProcessStartInfo("mono", """" & IO.Path.Combine(FHEMStandIn.Stubs, "RegistrySeed.exe") & """ " & UserPort) With {.UseShellExecute = False, .RedirectStandardOutput = True})
             Seed.WaitForExit()
         End Using
     End Sub

@@ -1,13 +1,13 @@
 ' Stand-in for the machine values that Windows keeps under HKEY_LOCAL_MACHINE: writes the OS, CPU,
 ' BIOS and .NET release values that the program reads into Mono's registry, taken from this
 ' machine where Linux has them (/etc/os-release, the kernel, /proc/cpuinfo, /sys/class/dmi/id),
-' and one service entry.
+' one service entry, and the user's entries under HKEY_USERS.
 Imports System.IO
 Imports Microsoft.Win32
 
 Module RegistrySeed
 
-    Sub Main()
+    Sub Main(ByVal Args As String())
         Dim Os As Dictionary(Of String, String) = KeyValues("/etc/os-release", "="c)
         Using Key As RegistryKey = Registry.LocalMachine.CreateSubKey("SOFTWARE\Microsoft\Windows NT\CurrentVersion")
             Dim Kernel As String() = Environment.OSVersion.Version.ToString.Split("."c)
@@ -54,6 +54,18 @@ Module RegistrySeed
         Using Key As RegistryKey = Registry.LocalMachine.CreateSubKey("SYSTEM\CurrentControlSet\Services\FHEM")
             Key.SetValue("DisplayName", "FHEM")
             Key.SetValue("ImagePath", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "FHEM.exe") & """")
+        End Using
+        ' The user as Windows keeps them under HKEY_USERS (the key of the user's SID is HKCU there):
+        ' the user's name, and the program's port where the user has set one (the argument sets it).
+        Using User As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\SyvaNix\WinControl")
+            If Args.Length > 0 Then User.SetValue("Server_ConnectPort", Args(0))
+            Dim Sid As String = "S-1-5-21-1000-1000-1000-" & (1000 + Environment.UserName.Length).ToString
+            Using Key As RegistryKey = Registry.Users.CreateSubKey(Sid & "\Volatile Environment")
+                Key.SetValue("USERNAME", Environment.UserName)
+            End Using
+            Using Key As RegistryKey = Registry.Users.CreateSubKey(Sid & "\Software\SyvaNix\WinControl")
+                If User.GetValue("Server_ConnectPort") IsNot Nothing Then Key.SetValue("Server_ConnectPort", User.GetValue("Server_ConnectPort"))
+            End Using
         End Using
         Console.WriteLine("HKLM values seeded")
     End Sub
