@@ -80,8 +80,7 @@ Public Class FHEMStandIn
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If Not Server.HasExited Then Server.Kill()
-        Server.WaitForExit()
+        UI.Stop(Server)
         Server.Dispose()
     End Sub
 

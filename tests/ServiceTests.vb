@@ -115,7 +115,7 @@ Public Class ServiceTests
                 Assert.DoesNotContain(":8184/fhem/messagebox=Buero.PC%20messagebox%20Eins", Log)
             End Using
         Finally
-            User.Kill()
+            UI.Stop(User)
             Funktionen.WinControl_IsRunningAsService = False
         End Try
         Assert.Equal("vom Dienst", Registry.LocalMachine.OpenSubKey(Funktionen.WinControl_Const_RegistryPath).GetValue("wmi_test"))

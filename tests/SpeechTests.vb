@@ -41,7 +41,7 @@ Public Class SpeechTests
                     GC.WaitForPendingFinalizers()
                     Return Sent AndAlso IO.File.Exists(Sound) AndAlso New IO.FileInfo(Sound).Length > 8000
                 End Function, 40000))
-            Google.Kill()
+            UI.Stop(Google)
             Return Google.StandardOutput.ReadToEnd
         End Using
     End Function

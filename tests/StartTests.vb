@@ -31,7 +31,7 @@ Public Class StartTests
 
             Assert.NotEqual("", UI.WaitForWindow("^FHEM WinConnect$"))
             Assert.False(Program.HasExited)
-            Program.Kill()
+            UI.Stop(Program)
         End Using
         Assert.Equal("1", EULA())
     End Sub

@@ -97,6 +97,12 @@ Public Module UI
         Return Process.Start(New ProcessStartInfo("/bin/sh", "-c 'exec mono """ & GetType(Form1).Assembly.Location & """ " & Arguments & " >> " & Temp & "/program.log 2>&1'") With {.UseShellExecute = False})
     End Function
 
+    ''' <summary>Ends a process that a test started and waits for it; where Mono's Kill does not reach it, kill -9 does.</summary>
+    Public Sub [Stop](ByVal Program As Process)
+        If Not Program.HasExited Then Program.Kill()
+        If Not Program.WaitForExit(5000) Then Process.Start("kill", "-9 " & Program.Id).WaitForExit(5000)
+    End Sub
+
     ''' <summary>Runs xdotool on the X display and returns what it printed.</summary>
     Public Function Xdotool(ByVal Arguments As String) As String
         Using Tool As Process = Process.Start(New ProcessStartInfo("xdotool", Arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
@@ -119,7 +125,7 @@ Public Module UI
     ''' <summary>Seeds the machine values of the registry (stubs/RegistrySeed), with the user's port where given.</summary>
     Public Sub SeedRegistry(Optional ByVal UserPort As String = "")
         Using Seed As Process = Process.Start(New ProcessStartInfo("mono", """" & IO.Path.Combine(FHEMStandIn.Stubs, "RegistrySeed.exe") & """ " & UserPort) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-            Seed.WaitForExit()
+            Seed.WaitForExit(30000)
         End Using
     End Sub
 

@@ -91,7 +91,7 @@ Public Class WMITests
                     End Select
                     Return False
                 End Function, 40000))
-            Sleeping.Kill()
+            UI.Stop(Sleeping)
         End Using
     End Sub
 
