@@ -79,6 +79,11 @@ Public Class FHEMStandIn
         Return Nothing
     End Function
 
+    ''' <summary>Whether the program is connected, has sent what it queued and has set the device on.</summary>
+    Public Function Ready() As Boolean
+        Return Funktionen.WinControl_Server_IsStarted AndAlso Funktionen.FHEM_IsConnected AndAlso Funktionen.FHEM_SET_Arraylist.Count = 0 AndAlso Reading("state") = "on"
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         UI.Stop(Server)
         Server.Dispose()

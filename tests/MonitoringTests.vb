@@ -8,10 +8,6 @@ Public Class MonitoringTests
         UI.SeedRegistry()
     End Sub
 
-    Private Shared Function Ready(ByVal FHEM As FHEMStandIn) As Boolean
-        Return Funktionen.WinControl_Server_IsStarted AndAlso Funktionen.FHEM_IsConnected AndAlso Funktionen.FHEM_SET_Arraylist.Count = 0 AndAlso FHEM.Reading("state") = "on"
-    End Function
-
     <Fact>
     Public Sub Performance_RunsSoonAfterTheCommand_ThenAtTheInterval()
         Using FHEM As New FHEMStandIn
@@ -21,7 +17,7 @@ Public Class MonitoringTests
                 Function()
                     Select Case Stage
                         Case 0
-                            If Ready(FHEM) Then
+                            If FHEM.Ready() Then
                                 UI.Send("/fhem/checkperformance_interval=10")
                                 UI.Send("/fhem/checkperformance=WinConnect.PC%20checkperformance%20cpu;Processor;%%20Processor%20Time;_Total")
                                 Since = Date.Now
@@ -63,7 +59,7 @@ Public Class MonitoringTests
                     Funktionen.FileChange_LastDate = Date.MinValue
                     Select Case Stage
                         Case 0
-                            If Ready(FHEM) Then
+                            If FHEM.Ready() Then
                                 UI.Send("/fhem/file_order=descending")
                                 UI.Send("/fhem/file_dir=WinConnect.PC%20file_dir%20" & Folder)
                                 Stage = 1
@@ -104,7 +100,7 @@ Public Class MonitoringTests
                 Function()
                     Select Case Stage
                         Case 0
-                            If Ready(FHEM) Then
+                            If FHEM.Ready() Then
                                 UI.Send("/fhem/checkservice=WinConnect.PC%20checkservice%20WinControlTest;Fehlt")
                                 UI.Send("/fhem/checkprocess=WinConnect.PC%20checkprocess%20wincontrol-dienst.exe")
                                 Stage = 1
@@ -133,7 +129,7 @@ Public Class MonitoringTests
                 Function()
                     Select Case Stage
                         Case 0
-                            If Ready(FHEM) Then
+                            If FHEM.Ready() Then
                                 UI.Send("/fhem/user_aktividletime=2")
                                 Stage = 1
                             End If

@@ -16,10 +16,6 @@ Public Class ServiceTests
         IO.File.Copy(IO.Path.Combine(FHEMStandIn.Stubs, "WinControlService.exe"), IO.Path.Combine(Folder, "WinControlService.exe"))
     End Sub
 
-    Private Shared Function Ready(ByVal FHEM As FHEMStandIn) As Boolean
-        Return Funktionen.WinControl_Server_IsStarted AndAlso Funktionen.FHEM_IsConnected AndAlso Funktionen.FHEM_SET_Arraylist.Count = 0 AndAlso FHEM.Reading("state") = "on"
-    End Function
-
     <Fact>
     Public Sub Powerstate_NewerVersion_FetchesTheFilesAndWritesTheScript_ButRefusesAWrongFile()
         Dim Script As String = IO.Path.Combine(Environment.GetEnvironmentVariable("TEMP"), "update_wincontrol.cmd")
@@ -29,7 +25,7 @@ Public Class ServiceTests
                 Function()
                     Select Case Stage
                         Case 0
-                            If Ready(FHEM) Then
+                            If FHEM.Ready() Then
                                 UI.Send("/fhem/powerstate=on;none;9.9")
                                 Stage = 1
                             End If
@@ -61,7 +57,7 @@ Public Class ServiceTests
             Dim Clicked As Boolean = False
             Assert.True(UI.Run(Sub() UI.MainWindow().Show(),
                 Function()
-                    If Not Clicked AndAlso Ready(FHEM) Then
+                    If Not Clicked AndAlso FHEM.Ready() Then
                         UI.MainWindow().B_InstallWinControlSerivce.PerformClick()
                         Clicked = True
                     End If
@@ -96,7 +92,7 @@ Public Class ServiceTests
                                 Catch ex As Net.Sockets.SocketException
                                     Return False
                                 End Try
-                                If Not Ready(FHEM) Then Return False
+                                If Not FHEM.Ready() Then Return False
                                 UI.Send("/fhem/messagebox=WinConnect.PC%20messagebox%20[nobody]Eins")
                                 UI.Send("/fhem/messagebox=WinConnect.PC%20messagebox%20[" & Environment.UserName & "]Zwei")
                                 UI.Send("/fhem/messagebox=WinConnect.PC%20messagebox%20Drei")

@@ -15,10 +15,6 @@ Public Class SpeechTests
         IO.File.Delete(Sound)
     End Sub
 
-    Private Shared Function Ready(ByVal FHEM As FHEMStandIn) As Boolean
-        Return Funktionen.WinControl_Server_IsStarted AndAlso Funktionen.FHEM_IsConnected AndAlso Funktionen.FHEM_SET_Arraylist.Count = 0 AndAlso FHEM.Reading("state") = "on"
-    End Function
-
     ''' <summary>Sends ttsmsg with this tts_language; returns what Google's stand-in printed once the sound file has the speech.</summary>
     Private Shared Function Speak(ByVal Language As String, ByVal Message As String) As String
         Registry.CurrentUser.CreateSubKey(Funktionen.WinControl_Const_RegistryPath).SetValue("tts_language", Language)
@@ -32,7 +28,7 @@ Public Class SpeechTests
             Dim Sent As Boolean = False
             Assert.True(UI.Run(Sub() UI.MainWindow().Show(),
                 Function()
-                    If Not Sent AndAlso Ready(FHEM) Then
+                    If Not Sent AndAlso FHEM.Ready() Then
                         UI.Send("/fhem/ttsmsg=WinConnect.PC%20ttsmsg%20" & Uri.EscapeDataString(Message))
                         Sent = True
                     End If
@@ -70,7 +66,7 @@ Public Class SpeechTests
                     Dim Engine = UI.MainWindow().STT_Engine
                     Select Case Stage
                         Case 0
-                            If Ready(FHEM) Then
+                            If FHEM.Ready() Then
                                 UI.Send("/fhem/speechcommands=WinConnect.PC%20speechcommands%20licht%20an;licht%20aus")
                                 UI.Send("/fhem/speechquality=95")
                                 Stage = 1

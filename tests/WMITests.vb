@@ -8,10 +8,6 @@ Public Class WMITests
         UI.SeedRegistry()
     End Sub
 
-    Private Shared Function Ready(ByVal FHEM As FHEMStandIn) As Boolean
-        Return Funktionen.WinControl_Server_IsStarted AndAlso Funktionen.FHEM_IsConnected AndAlso Funktionen.FHEM_SET_Arraylist.Count = 0 AndAlso FHEM.Reading("state") = "on"
-    End Function
-
     ''' <summary>
     ''' Opens the WMI window with the main window's button and, once it lists the namespaces,
     ''' queries the class, picks the property and selects the cells (row, column) that Pick names;
@@ -47,7 +43,7 @@ Public Class WMITests
                     Dim List As DataGridView = UI.MainWindow().DGV_WMI
                     Select Case Stage
                         Case 0
-                            If Ready(FHEM) AndAlso Query("root\CIMV2", "Win32_OperatingSystem", "Caption", Function(G) {G.Rows(0).Cells("CSName")}) IsNot Nothing Then Stage = 1
+                            If FHEM.Ready() AndAlso Query("root\CIMV2", "Win32_OperatingSystem", "Caption", Function(G) {G.Rows(0).Cells("CSName")}) IsNot Nothing Then Stage = 1
                         Case 1
                             If UI.ClickWindow("^Yes$", 1) Then Stage = 2
                         Case 2
@@ -80,7 +76,7 @@ Public Class WMITests
                 Function()
                     Select Case Stage
                         Case 0
-                            If Ready(FHEM) AndAlso Query("root\CIMV2", "Win32_Process", "ProcessId", Function(G) G.Rows.Cast(Of DataGridViewRow).Where(Function(R) CStr(R.Cells("Name").Value).EndsWith("a'b\c")).Select(Function(R) R.Cells("Name"))) IsNot Nothing Then Stage = 1
+                            If FHEM.Ready() AndAlso Query("root\CIMV2", "Win32_Process", "ProcessId", Function(G) G.Rows.Cast(Of DataGridViewRow).Where(Function(R) CStr(R.Cells("Name").Value).EndsWith("a'b\c")).Select(Function(R) R.Cells("Name"))) IsNot Nothing Then Stage = 1
                         Case 1
                             ' One process matches: the value is offered.
                             If UI.WaitForWindow("^WMI Ergebnis$", 1) <> "" AndAlso UI.ClickWindow("^Yes$", 1) Then Stage = 2
@@ -103,7 +99,7 @@ Public Class WMITests
                 Function()
                     Select Case Stage
                         Case 0
-                            If Ready(FHEM) AndAlso Query("root\CIMV2", "Win32_Process", "Name", Function(G) {G.Rows(0).Cells("ProcessId"), G.Rows(1).Cells("ProcessId")}) IsNot Nothing Then Stage = 1
+                            If FHEM.Ready() AndAlso Query("root\CIMV2", "Win32_Process", "Name", Function(G) {G.Rows(0).Cells("ProcessId"), G.Rows(1).Cells("ProcessId")}) IsNot Nothing Then Stage = 1
                         Case 1
                             If UI.WaitForWindow("^Zellen Auswahl$", 1) <> "" AndAlso UI.ClickWindow("^OK$", 1) Then Stage = 2
                         Case 2
@@ -144,7 +140,7 @@ Public Class WMITests
             Dim Sent As Boolean = False
             Assert.True(UI.Run(Sub() UI.MainWindow().Show(),
                 Function()
-                    If Not Sent AndAlso Ready(FHEM) AndAlso FHEM.Reading("brightness") IsNot Nothing Then
+                    If Not Sent AndAlso FHEM.Ready() AndAlso FHEM.Reading("brightness") IsNot Nothing Then
                         UI.Send("/fhem/setBrightness=30")
                         Sent = True
                     End If
