@@ -368,7 +368,7 @@ Public Class Form1
         WMI_Config_IsChanged = False
         WMI_IsLoading = True
         DGV_WMI.Rows.Clear()
-        Dim Key As Microsoft.Win32.RegistryKey = If(WinControl_Service_IsInstalled, Microsoft.Win32.Registry.LocalMachine, Microsoft.Win32.Registry.CurrentUser).OpenSubKey(WinControl_Const_RegistryPath)
+        Dim Key As Microsoft.Win32.RegistryKey = WMI_SettingsKey(False)
         If Key IsNot Nothing Then
             For Each Name As String In Key.GetValueNames.Where(Function(N) N.StartsWith("WMI_"))
                 Dim Fields As String() = Key.GetValue(Name).ToString.Split(";"c)
@@ -378,6 +378,11 @@ Public Class Form1
         End If
         WMI_IsLoading = False
     End Sub
+
+    ''' <summary>The settings key that holds the WMI list: the machine's where the service keeps the settings, as RegistryUserReadValue reads them.</summary>
+    Private Function WMI_SettingsKey(ByVal Writable As Boolean) As Microsoft.Win32.RegistryKey
+        Return If(WinControl_Service_IsInstalled, Microsoft.Win32.Registry.LocalMachine, Microsoft.Win32.Registry.CurrentUser).OpenSubKey(WinControl_Const_RegistryPath, Writable)
+    End Function
 
     Private Sub WMI_Save(ByVal Row As DataGridViewRow)
         Registry_Write_Value_User(WinControl_Const_RegistryPath, "WMI_" & Row.Cells("C_ReadingName").Value,
@@ -406,7 +411,7 @@ Public Class Form1
     Private Sub DGV_WMI_RowsRemoved(sender As Object, e As DataGridViewRowsRemovedEventArgs) Handles DGV_WMI.RowsRemoved
         If WMI_IsLoading OrElse Disposing Then Exit Sub
         Dim Kept As List(Of String) = DGV_WMI.Rows.Cast(Of DataGridViewRow).Select(Function(R) "WMI_" & CStr(R.Cells("C_ReadingName").Value)).ToList
-        Using Key As Microsoft.Win32.RegistryKey = If(WinControl_Service_IsInstalled, Microsoft.Win32.Registry.LocalMachine, Microsoft.Win32.Registry.CurrentUser).OpenSubKey(WinControl_Const_RegistryPath, Not WinControl_Service_IsInstalled)
+        Using Key As Microsoft.Win32.RegistryKey = WMI_SettingsKey(Not WinControl_Service_IsInstalled)
             If Key Is Nothing Then Exit Sub
             For Each Name As String In Key.GetValueNames.Where(Function(N) N.StartsWith("WMI_") AndAlso Not Kept.Contains(N)).ToList
                 If WinControl_Service_IsInstalled Then
@@ -470,13 +475,13 @@ Public Class Form1
         Using Client As New Net.WebClient, Decoder As New NLayer.MpegFile(New IO.MemoryStream(Client.DownloadData(My.Settings.TTS_GoogleURL & "?ie=UTF-8&client=tw-ob&tl=" & Uri.EscapeDataString(TTS_Voice("Google")) & "&q=" & Uri.EscapeDataString(Message))))
             Dim Samples(4095) As Single
             Dim Pcm As New IO.MemoryStream
-            Dim Count As Integer = Decoder.ReadSamples(Samples, 0, Samples.Length)
-            Do While Count > 0
+            Dim Count As Integer
+            Do
+                Count = Decoder.ReadSamples(Samples, 0, Samples.Length)
                 For I As Integer = 0 To Count - 1
                     Pcm.Write(BitConverter.GetBytes(CShort(Math.Max(-1, Math.Min(1, Samples(I))) * 32767)), 0, 2)
                 Next
-                Count = Decoder.ReadSamples(Samples, 0, Samples.Length)
-            Loop
+            Loop While Count > 0
             TTS_Play(Pcm.ToArray, Decoder.SampleRate, Decoder.Channels)
         End Using
     End Sub

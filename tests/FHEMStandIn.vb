@@ -13,10 +13,7 @@ Public Class FHEMStandIn
     Private ReadOnly Login As NetworkCredential
 
     Public Sub New(Optional ByVal User As String = "", Optional ByVal Password As String = "", Optional ByVal Folder As String = "")
-        Dim Free As New Sockets.TcpListener(IPAddress.Loopback, 0)
-        Free.Start()
-        Port = CType(Free.LocalEndpoint, IPEndPoint).Port
-        Free.Stop()
+        Port = UI.FreePort()
         If User <> "" Then Login = New NetworkCredential(User, Password)
 
         Dim Arguments As String = """" & IO.Path.Combine(Stubs, "FHEM.exe") & """ " & Port & " WinConnect.PC"

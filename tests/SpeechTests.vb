@@ -18,10 +18,7 @@ Public Class SpeechTests
     ''' <summary>Sends ttsmsg with this tts_language; returns what Google's stand-in printed once the sound file has the speech.</summary>
     Private Shared Function Speak(ByVal Language As String, ByVal Message As String) As String
         Registry.CurrentUser.CreateSubKey(Funktionen.WinControl_Const_RegistryPath).SetValue("tts_language", Language)
-        Dim Free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        Free.Start()
-        Dim Port As Integer = CType(Free.LocalEndpoint, Net.IPEndPoint).Port
-        Free.Stop()
+        Dim Port As Integer = UI.FreePort()
         WinControl.My.MySettings.Default("TTS_GoogleURL") = "http://127.0.0.1:" & Port & "/translate_tts"
         Using Google As Process = Process.Start(New ProcessStartInfo("mono", """" & IO.Path.Combine(FHEMStandIn.Stubs, "GoogleTTS.exe") & """ " & Port) With {.UseShellExecute = False, .RedirectStandardOutput = True}), FHEM As New FHEMStandIn
             Google.StandardOutput.ReadLine()

@@ -97,6 +97,14 @@ Public Module UI
         Return Process.Start(New ProcessStartInfo("/bin/sh", "-c 'exec mono """ & GetType(Form1).Assembly.Location & """ " & Arguments & " >> " & Temp & "/program.log 2>&1'") With {.UseShellExecute = False})
     End Function
 
+    ''' <summary>A port of 127.0.0.1 that nothing listens on, for a stand-in to take.</summary>
+    Public Function FreePort() As Integer
+        Dim Free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        Free.Start()
+        FreePort = CType(Free.LocalEndpoint, Net.IPEndPoint).Port
+        Free.Stop()
+    End Function
+
     ''' <summary>Ends a process that a test started and waits for it; where Mono's Kill does not reach it, kill -9 does.</summary>
     Public Sub [Stop](ByVal Program As Process)
         If Not Program.HasExited Then Program.Kill()

@@ -11,7 +11,7 @@ Public Class VoiceId
         MyBase.New(Value)
     End Sub
 
-    Public Shared Function FindValue(ByVal Value As String) As VoiceId
+    Public Shared Shadows Function FindValue(ByVal Value As String) As VoiceId
         Return New VoiceId(Value)
     End Function
 End Class
