@@ -3,6 +3,7 @@
 ''' runs the periodic checks, sends the queued readings and shows the log.
 ''' </summary>
 Public Class Form1
+    Implements ISampleGrabberCB
 
     Private FHEM_DeviceIsAvailable As Boolean = False
     Private FHEM_LastConnectCheckDate As Date = DateTime.Now
@@ -14,6 +15,11 @@ Public Class Form1
     Private Brightness_Reading As String = ""
     Private WMI_IsLoading As Boolean = False
     Friend WithEvents STT_Engine As Speech.Recognition.SpeechRecognitionEngine
+    Private Camera_Graph As IFilterGraph2
+    Private Camera_Width, Camera_Height As Integer
+    Private Camera_Buffer, Motion_Frame As Byte()
+    Private Camera_Window As Kamera
+    Private Motion_LastCheck As Date
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         NotifyIcon1.Icon = My.Resources.fhem_disconnected
@@ -47,6 +53,11 @@ Public Class Form1
         If Wert <> "cannot read the string" Then FileChange_Dir = Wert
         Wert = RegistryUserReadValue(WinControl_Const_RegistryPath, "picture_dir")
         If Wert <> "cannot read the string" Then Picture_Dir = Wert
+
+        ' The motion detection's pace in seconds, the change of a pixel's colour that counts and the percent of changed pixels that is motion.
+        Motion_Second = 1
+        Motion_Difference = 30
+        Motion_Save_Changes = 5
 
         WMI_Load()
         STT_Start()
@@ -84,6 +95,7 @@ Public Class Form1
                 WinControl_IsRunningUpdate = True
                 FHEM_Update_Winconnect_GUI()
             End If
+            Check_Run("Camera_Check", AddressOf Camera_Check)
             If FHEM_IsConnected Then Monitoring_Check()
             FHEM_SendReadings()
             Notify_Show()
@@ -460,6 +472,7 @@ Public Class Form1
     Public Sub Application_Exit(ByVal Restart As Boolean)
         WinControl_IsCloseing = True
         Timer_FHEM.Stop()
+        Camera_Stop()
         If Server IsNot Nothing Then Server.Close()
         NotifyIcon1.Visible = False
         Log_Write(Log_Const_GUI, "WinControl stop", True)
@@ -547,6 +560,154 @@ Public Class Form1
         STT_LastDate = DateTime.Now
         Log_Write(Log_Const_SPEECH, e.Result.Text & " (" & Math.Round(e.Result.Confidence * 100) & "%)", True)
         FHEM_SET("spoken", e.Result.Text)
+    End Sub
+
+    ''' <summary>
+    ''' Opens the camera window while Camera_Mode is "ON" and closes it once it is not (its exit
+    ''' button and its closing set "OFF"); takes the picture that picture_make asks for and looks
+    ''' for motion. The camera runs while the window, a picture or the motion autodetect needs it.
+    ''' </summary>
+    Private Sub Camera_Check()
+        If Camera_Mode = "ON" AndAlso Camera_Window Is Nothing Then
+            Camera_Window = New Kamera
+            Camera_Window.PB_Kamera_Video.SizeMode = PictureBoxSizeMode.Zoom
+            Camera_Window.Show()
+            Log_Write(Log_Const_CAMERA, "camera ON", True)
+        ElseIf Camera_Mode <> "ON" AndAlso Camera_Window IsNot Nothing Then
+            Camera_Window.Close()
+            Camera_Window = Nothing
+            Log_Write(Log_Const_CAMERA, "camera OFF", True)
+        End If
+        Dim Needed As Boolean = Camera_Window IsNot Nothing OrElse Picture_Make = "True" OrElse CheckBox_Motion_Autodetect.Checked
+        If Not Needed AndAlso Camera_Stat Then Camera_Stop()
+        If Needed AndAlso Not Camera_Stat Then Camera_Start()
+        Picture_Check()
+        Motion_Check()
+        Motion_Readings()
+    End Sub
+
+    ''' <summary>Runs the first video input device into a sample grabber that hands each frame (RGB24) to BufferCB; an error is kept in Camera_lasterror and logged once.</summary>
+    Private Sub Camera_Start()
+        Try
+            Dim Device As DsDevice = DsDevice.GetDevicesOfCat(FilterCategory.VideoInputDevice).FirstOrDefault
+            If Device Is Nothing Then Throw New Exception("keine Kamera gefunden")
+            Camera_Graph = New FilterGraph
+            Dim Source As IBaseFilter = Nothing
+            DsError.ThrowExceptionForHR(Camera_Graph.AddSourceFilterForMoniker(Device.Mon, Nothing, Device.Name, Source))
+            Dim Grabber As ISampleGrabber = New SampleGrabber
+            Dim Media As New AMMediaType With {.majorType = MediaType.Video, .subType = MediaSubType.RGB24, .formatType = FormatType.VideoInfo}
+            DsError.ThrowExceptionForHR(Grabber.SetMediaType(Media))
+            DsError.ThrowExceptionForHR(Grabber.SetCallback(Me, 1))
+            DsError.ThrowExceptionForHR(Camera_Graph.AddFilter(Grabber, "Grabber"))
+            Dim Builder As ICaptureGraphBuilder2 = New CaptureGraphBuilder2
+            DsError.ThrowExceptionForHR(Builder.SetFiltergraph(Camera_Graph))
+            DsError.ThrowExceptionForHR(Builder.RenderStream(PinCategory.Capture, MediaType.Video, Source, Nothing, Grabber))
+            DsError.ThrowExceptionForHR(Grabber.GetConnectedMediaType(Media))
+            Dim Header As VideoInfoHeader = Runtime.InteropServices.Marshal.PtrToStructure(Media.formatPtr, GetType(VideoInfoHeader))
+            Camera_Width = Header.BmiHeader.Width
+            Camera_Height = Header.BmiHeader.Height
+            DsUtils.FreeAMMediaType(Media)
+            DsError.ThrowExceptionForHR(CType(Camera_Graph, IMediaControl).Run())
+            Camera_lasterror = ""
+            Camera_Stat = True
+        Catch ex As Exception
+            If ex.Message <> Camera_lasterror Then Log_Write(Log_Const_CAMERA, "ERROR = " & ex.Message, True)
+            Camera_lasterror = ex.Message
+            Camera_Stop()
+        End Try
+    End Sub
+
+    Private Sub Camera_Stop()
+        Camera_Stat = False
+        If Camera_Graph IsNot Nothing Then
+            CType(Camera_Graph, IMediaControl).Stop()
+            If Runtime.InteropServices.Marshal.IsComObject(Camera_Graph) Then Runtime.InteropServices.Marshal.ReleaseComObject(Camera_Graph)
+            Camera_Graph = Nothing
+        End If
+        Camera_Buffer = Nothing
+        Motion_Frame = Nothing
+    End Sub
+
+    ''' <summary>The grabber's frame, on the graph's thread: kept, and shown in the camera window.</summary>
+    Private Function BufferCB(ByVal SampleTime As Double, ByVal pBuffer As IntPtr, ByVal BufferLen As Integer) As Integer Implements ISampleGrabberCB.BufferCB
+        Dim Frame(BufferLen - 1) As Byte
+        Runtime.InteropServices.Marshal.Copy(pBuffer, Frame, 0, BufferLen)
+        Camera_Buffer = Frame
+        If Camera_Window IsNot Nothing Then BeginInvoke(New MethodInvoker(AddressOf Camera_Show))
+        Return 0
+    End Function
+
+    Private Function SampleCB(ByVal SampleTime As Double, ByVal pSample As IMediaSample) As Integer Implements ISampleGrabberCB.SampleCB
+        Return 0
+    End Function
+
+    Private Sub Camera_Show()
+        If Camera_Window Is Nothing OrElse Camera_Buffer Is Nothing Then Exit Sub
+        Dim Old As Image = Camera_Window.PB_Kamera_Video.Image
+        Camera_Window.PB_Kamera_Video.Image = Camera_Bitmap(Camera_Buffer)
+        If Old IsNot Nothing Then Old.Dispose()
+    End Sub
+
+    ''' <summary>A frame (RGB24, bottom-up) as a picture.</summary>
+    Private Function Camera_Bitmap(ByVal Frame As Byte()) As Bitmap
+        Dim Picture As New Bitmap(Camera_Width, Camera_Height, Imaging.PixelFormat.Format24bppRgb)
+        Dim Data As Imaging.BitmapData = Picture.LockBits(New Rectangle(0, 0, Camera_Width, Camera_Height), Imaging.ImageLockMode.WriteOnly, Picture.PixelFormat)
+        Runtime.InteropServices.Marshal.Copy(Frame, 0, Data.Scan0, Math.Min(Frame.Length, Data.Stride * Camera_Height))
+        Picture.UnlockBits(Data)
+        Picture.RotateFlip(RotateFlipType.RotateNoneFlipY)
+        Return Picture
+    End Function
+
+    ''' <summary>Keeps the camera's frame in Picture_Dir, named by its prefix and the date and time; returns the file's name.</summary>
+    Private Function Picture_Save(ByVal Prefix As String) As String
+        If Not IO.Directory.Exists(Picture_Dir) Then Throw New IO.DirectoryNotFoundException("picture_dir '" & Picture_Dir & "' nicht gefunden")
+        If Camera_Buffer Is Nothing Then Throw New Exception(Camera_lasterror)
+        Dim Filename As String = IO.Path.Combine(Picture_Dir, Prefix & Format(DateTime.Now, "yyyyMMdd_HHmmss") & ".jpg")
+        Using Picture As Bitmap = Camera_Bitmap(Camera_Buffer)
+            Picture.Save(Filename, Imaging.ImageFormat.Jpeg)
+        End Using
+        Return Filename
+    End Function
+
+    ''' <summary>Takes the picture that picture_make asked for from the camera's next frame; its name and the error ("none") go to FHEM.</summary>
+    Private Sub Picture_Check()
+        If Picture_Make <> "True" Then Exit Sub
+        ' Waits for the camera's first frame, unless the folder or the camera is missing.
+        If Camera_Buffer Is Nothing AndAlso Camera_lasterror = "" AndAlso IO.Directory.Exists(Picture_Dir) Then Exit Sub
+        Picture_Make = ""
+        Try
+            Picture_Filename = Picture_Save("picture_")
+            Picture_lasterror = "none"
+            FHEM_SET("picture_filename", Picture_Filename)
+        Catch ex As Exception
+            Picture_lasterror = ex.Message
+            Log_Write(Log_Const_CAMERA, "picture ERROR = " & ex.Message, True)
+        End Try
+        FHEM_SET("picture_lasterror", Picture_lasterror)
+    End Sub
+
+    ''' <summary>
+    ''' With the motion autodetect on, compares the frame every Motion_Second seconds with the one
+    ''' compared before: a pixel whose colour changed by more than Motion_Difference counts; at
+    ''' least Motion_Save_Changes percent of changed pixels is motion, whose picture is kept.
+    ''' </summary>
+    Private Sub Motion_Check()
+        Dim Frame As Byte() = Camera_Buffer
+        If Not CheckBox_Motion_Autodetect.Checked OrElse Frame Is Nothing OrElse DateDiff(DateInterval.Second, Motion_LastCheck, DateTime.Now) < Motion_Second Then Exit Sub
+        Motion_LastCheck = DateTime.Now
+        Dim Before As Byte() = Motion_Frame
+        Motion_Frame = Frame
+        If Before Is Nothing OrElse Before.Length <> Frame.Length Then Exit Sub
+        Dim Changed As Integer = 0
+        For I As Integer = 0 To Frame.Length - 3 Step 3
+            If (Math.Abs(CInt(Frame(I)) - Before(I)) + Math.Abs(CInt(Frame(I + 1)) - Before(I + 1)) + Math.Abs(CInt(Frame(I + 2)) - Before(I + 2))) / 3 > Motion_Difference Then Changed += 1
+        Next
+        Motion_Changes = Changed * 100 \ (Frame.Length \ 3)
+        Motion_LastDetect = Motion_Changes >= Motion_Save_Changes
+        If Motion_LastDetect Then
+            Motion_last_Filename = Picture_Save("motion_")
+            Log_Write(Log_Const_MOTION, Motion_Changes & "% " & Motion_last_Filename, True)
+        End If
     End Sub
 
 End Class
