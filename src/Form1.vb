@@ -658,12 +658,12 @@ Public Class Form1
         Return Picture
     End Function
 
-    ''' <summary>Keeps the camera's frame in Picture_Dir, named by its prefix and the date and time; returns the file's name.</summary>
-    Private Function Picture_Save(ByVal Prefix As String) As String
+    ''' <summary>Keeps a frame of the camera in Picture_Dir, named by its prefix and the date and time; returns the file's name.</summary>
+    Private Function Picture_Save(ByVal Prefix As String, ByVal Frame As Byte()) As String
         If Not IO.Directory.Exists(Picture_Dir) Then Throw New IO.DirectoryNotFoundException("picture_dir '" & Picture_Dir & "' nicht gefunden")
-        If Camera_Buffer Is Nothing Then Throw New Exception(Camera_lasterror)
+        If Frame Is Nothing Then Throw New Exception(Camera_lasterror)
         Dim Filename As String = IO.Path.Combine(Picture_Dir, Prefix & Format(DateTime.Now, "yyyyMMdd_HHmmss") & ".jpg")
-        Using Picture As Bitmap = Camera_Bitmap(Camera_Buffer)
+        Using Picture As Bitmap = Camera_Bitmap(Frame)
             Picture.Save(Filename, Imaging.ImageFormat.Jpeg)
         End Using
         Return Filename
@@ -676,7 +676,7 @@ Public Class Form1
         If Camera_Buffer Is Nothing AndAlso Camera_lasterror = "" AndAlso IO.Directory.Exists(Picture_Dir) Then Exit Sub
         Picture_Make = ""
         Try
-            Picture_Filename = Picture_Save("picture_")
+            Picture_Filename = Picture_Save("picture_", Camera_Buffer)
             Picture_lasterror = "none"
             FHEM_SET("picture_filename", Picture_Filename)
         Catch ex As Exception
@@ -705,7 +705,7 @@ Public Class Form1
         Motion_Changes = Changed * 100 \ (Frame.Length \ 3)
         Motion_LastDetect = Motion_Changes >= Motion_Save_Changes
         If Motion_LastDetect Then
-            Motion_last_Filename = Picture_Save("motion_")
+            Motion_last_Filename = Picture_Save("motion_", Frame)
             Log_Write(Log_Const_MOTION, Motion_Changes & "% " & Motion_last_Filename, True)
         End If
     End Sub
