@@ -166,6 +166,7 @@ Partial Class Form1
         Me.TextBox_Log.ScrollBars = System.Windows.Forms.ScrollBars.Both
         Me.TextBox_Log.Size = New System.Drawing.Size(860, 238)
         Me.TextBox_Log.TabIndex = 0
+        Me.TextBox_Log.WordWrap = False
         '
         'GroupBox_CoreTemp
         '
