@@ -2138,7 +2138,7 @@ Public Class Funktionen
 
             Dim TmpBuchstabe As String = ""
             Dim TmpCounter_sub As Integer = 0
-            For Each TmpBuchstabe_UCase As String In DriveInfoChange_SendInfo
+            For Each TmpBuchstabe_UCase As String In DriveInfoChange_SendInfo.ToArray
                 If TmpBuchstabe_UCase.Length >= 1 Then
                     TmpBuchstabe = TmpBuchstabe_UCase.Substring(0, 1)
                 End If
@@ -2148,7 +2148,7 @@ Public Class Funktionen
 
                     FHEM_Readings_Delete("drive_" & TmpBuchstabe & "_", "delete drive " & TmpBuchstabe)
 
-                    DriveInfoChange_SendInfo.Item(TmpCounter_sub) = ""
+                    DriveInfoChange_SendInfo.Remove(TmpBuchstabe_UCase)
                 End If
 
                 TmpCounter_sub = TmpCounter_sub + 1

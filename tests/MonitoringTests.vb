@@ -184,7 +184,11 @@ Public Class MonitoringTests
             Funktionen.OS_RunTime_Minute = ""
             Assert.True(UI.Run(Sub() UI.MainWindow().Show(),
                 Function()
-                    If Seen = Date.MaxValue AndAlso FHEM.Reading("drive_/_Type") = "Fixed" AndAlso FHEM.Reading("os_RunTime_Minute") IsNot Nothing Then Seen = Date.Now
+                    If Seen = Date.MaxValue AndAlso FHEM.Reading("drive_/_Type") = "Fixed" AndAlso FHEM.Reading("os_RunTime_Minute") IsNot Nothing Then
+                        Seen = Date.Now
+                        ' The drives once more, as 10 s later: Mono's "/" is no drive letter, so the first check has dropped it as removed.
+                        Funktionen.DriveInfoChange_LastDate = Date.MinValue
+                    End If
                     ' Some more ticks, in which the battery check fails again.
                     Log = UI.MainWindow().TextBox_Log.Text
                     Return (Date.Now - Seen).TotalSeconds > 3
@@ -193,6 +197,8 @@ Public Class MonitoringTests
             Assert.True(IsNumeric(FHEM.Reading("os_RunTime_Minute")))
             ' Mono has no battery status: the check fails, and its error is logged once.
             Assert.Single(Log.Split(ControlChars.Lf).Where(Function(Line) Line.Contains("Check_Battery ERROR")))
+            ' A removed drive does not stop the drive check.
+            Assert.DoesNotContain("Check_DriveInfo ERROR", Log)
         End Using
     End Sub
 
