@@ -467,13 +467,14 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Ends the program cleanly; Restart says whether it was asked to start again.
+    ''' Ends the program cleanly; Restart says whether it was asked to start again. Stop, not
+    ''' Close, ends the server's loop: Mono's HttpListener goes on listening after Close.
     ''' </summary>
     Public Sub Application_Exit(ByVal Restart As Boolean)
         WinControl_IsCloseing = True
         Timer_FHEM.Stop()
         Camera_Stop()
-        If Server IsNot Nothing Then Server.Close()
+        If Server IsNot Nothing Then Server.Stop()
         NotifyIcon1.Visible = False
         Log_Write(Log_Const_GUI, "WinControl stop", True)
         If Restart Then
@@ -481,6 +482,9 @@ Public Class Form1
         Else
             Application.Exit()
         End If
+        ' Mono's DoEvents drops the quit that Application.Exit posts while the program pumps
+        ' messages itself (the start's progress bar, a request to FHEM), so End ends the program.
+        End
     End Sub
 
     ''' <summary>Speaks with Google's voice for the language that follows "Google" in tts_language (as "Google de").</summary>

@@ -27,11 +27,14 @@ Public Class StartTests
     Public Sub Licence_Agree_StoresEULAAndGoesOn()
         UI.ClearSettings()
         Using Program As Process = UI.StartProgram("")
-            Assert.True(UI.ClickWindow("^Stimme zu$"))
+            Try
+                Assert.True(UI.ClickWindow("^Stimme zu$"))
 
-            Assert.NotEqual("", UI.WaitForWindow("^FHEM WinConnect$"))
-            Assert.False(Program.HasExited)
-            UI.Stop(Program)
+                Assert.NotEqual("", UI.WaitForWindow("^FHEM WinConnect$"))
+                Assert.False(Program.HasExited)
+            Finally
+                UI.Stop(Program)
+            End Try
         End Using
         Assert.Equal("1", EULA())
     End Sub
@@ -40,9 +43,13 @@ Public Class StartTests
     Public Sub Licence_Decline_StoresEULAAndEnds()
         UI.ClearSettings()
         Using Program As Process = UI.StartProgram("")
-            Assert.True(UI.ClickWindow("^Ablehnen$"))
+            Try
+                Assert.True(UI.ClickWindow("^Ablehnen$"))
 
-            Assert.True(Program.WaitForExit(15000))
+                Assert.True(Program.WaitForExit(15000))
+            Finally
+                UI.Stop(Program)
+            End Try
         End Using
         Assert.Equal("0", EULA())
     End Sub
@@ -52,9 +59,41 @@ Public Class StartTests
         UI.ClearSettings()
         Funktionen.Registry_Write_Value_User(Funktionen.WinControl_Const_RegistryPath, "EULA", "1")
         Using Program As Process = UI.StartProgram("")
-            Assert.True(UI.ClickWindow("^Beenden$"))
+            Try
+                Assert.True(UI.ClickWindow("^Beenden$"))
 
-            Assert.True(Program.WaitForExit(15000))
+                Assert.True(Program.WaitForExit(15000))
+            Finally
+                UI.Stop(Program)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Powermode_Restartservice_EndsProgramAndStartsItAgain()
+        UI.ClearSettings()
+        Funktionen.Registry_Write_Value_User(Funktionen.WinControl_Const_RegistryPath, "EULA", "1")
+        ' The program's own port: the main window that other tests showed here keeps 8183.
+        Dim Port As Integer = UI.FreePort()
+        Funktionen.Registry_Write_Value_User_GUI(Funktionen.WinControl_Const_RegistryPath, "Server_ConnectPort", Port.ToString)
+        ' An FHEM (the program's 8083) that takes the request and does not answer: the command comes
+        ' while the program waits for it, pumping messages itself.
+        Dim FHEM As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 8083)
+        FHEM.Start()
+        Using Program As Process = UI.StartProgram("")
+            Try
+                Dim PortCheck As Task(Of Net.Sockets.TcpClient) = FHEM.AcceptTcpClientAsync
+                Assert.True(PortCheck.Wait(20000))
+                Dim Request As Task(Of Net.Sockets.TcpClient) = FHEM.AcceptTcpClientAsync
+                Assert.True(Request.Wait(20000))
+                UI.Send("/fhem/powermode=RESTARTSERVICE", Port)
+
+                Assert.True(Program.WaitForExit(15000))
+                Assert.NotEqual("", UI.WaitForWindow("^FHEM WinConnect$"))
+            Finally
+                UI.StopPrograms()
+                FHEM.Stop()
+            End Try
         End Using
     End Sub
 

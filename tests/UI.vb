@@ -97,6 +97,16 @@ Public Module UI
         Return Process.Start(New ProcessStartInfo("/bin/sh", "-c 'exec mono """ & GetType(Form1).Assembly.Location & """ " & Arguments & " >> " & Temp & "/program.log 2>&1'") With {.UseShellExecute = False})
     End Function
 
+    ''' <summary>Ends every process that runs the program (its command line names it), also one that the program started itself.</summary>
+    Public Sub StopPrograms()
+        For Each Program As Process In Process.GetProcesses
+            Try
+                If IO.File.ReadAllText("/proc/" & Program.Id & "/cmdline").Contains(GetType(Form1).Assembly.Location) Then [Stop](Program)
+            Catch ex As IO.IOException
+            End Try
+        Next
+    End Sub
+
     ''' <summary>A port of 127.0.0.1 that nothing listens on, for a stand-in to take.</summary>
     Public Function FreePort() As Integer
         Dim Free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
@@ -146,9 +156,9 @@ Public Module UI
     End Function
 
     ''' <summary>Sends a request to the program's command server as FHEM does.</summary>
-    Public Sub Send(ByVal Request As String)
+    Public Sub Send(ByVal Request As String, Optional ByVal Port As Integer = 8183)
         ' As it stands: FHEM's requests hold characters (a lone %) that a URI class would escape.
-        Using Client As New Net.Sockets.TcpClient("127.0.0.1", 8183), Stream As Net.Sockets.NetworkStream = Client.GetStream
+        Using Client As New Net.Sockets.TcpClient("127.0.0.1", Port), Stream As Net.Sockets.NetworkStream = Client.GetStream
             Dim Bytes As Byte() = Text.Encoding.UTF8.GetBytes("GET " & Request & " HTTP/1.1" & vbCrLf & "Host: 127.0.0.1" & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
             Stream.Write(Bytes, 0, Bytes.Length)
             Dim Answer As New IO.StreamReader(Stream)
