@@ -97,4 +97,22 @@ Public Class StartTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SecondCopy_EndsAtOnce_FirstStays()
+        UI.ClearSettings()
+        Funktionen.Registry_Write_Value_User(Funktionen.WinControl_Const_RegistryPath, "EULA", "1")
+        Using First As Process = UI.StartProgram("")
+            Try
+                Assert.NotEqual("", UI.WaitForWindow("^FHEM WinConnect$"))
+                Using Second As Process = UI.StartProgram("")
+                    Assert.True(Second.WaitForExit(15000))
+                End Using
+
+                Assert.False(First.HasExited)
+            Finally
+                UI.StopPrograms()
+            End Try
+        End Using
+    End Sub
+
 End Class

@@ -90,11 +90,14 @@ Public Module UI
         Return Application.OpenForms.OfType(Of T).FirstOrDefault
     End Function
 
-    ''' <summary>Starts the program as its own process (mono WinControl.exe), under the tests' settings; its output goes to program.log in TEMP.</summary>
+    ''' <summary>
+    ''' Starts the program as its own process as the README does, under a copy of Mono's runtime
+    ''' named WinControl, and under the tests' settings; its output goes to program.log in TEMP.
+    ''' </summary>
     Public Function StartProgram(ByVal Arguments As String) As Process
         Dim Temp As String = Environment.GetEnvironmentVariable("TEMP")
         IO.Directory.CreateDirectory(Temp)
-        Return Process.Start(New ProcessStartInfo("/bin/sh", "-c 'exec mono """ & GetType(Form1).Assembly.Location & """ " & Arguments & " >> " & Temp & "/program.log 2>&1'") With {.UseShellExecute = False})
+        Return Process.Start(New ProcessStartInfo("/bin/sh", "-c '[ -x " & Temp & "/WinControl ] || cp ""$(readlink -f ""$(command -v mono)"")"" " & Temp & "/WinControl; exec " & Temp & "/WinControl """ & GetType(Form1).Assembly.Location & """ " & Arguments & " >> " & Temp & "/program.log 2>&1'") With {.UseShellExecute = False})
     End Function
 
     ''' <summary>Ends every process that runs the program (its command line names it), also one that the program started itself.</summary>
