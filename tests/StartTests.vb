@@ -93,6 +93,8 @@ Public Class StartTests
             Finally
                 UI.StopPrograms()
                 FHEM.Stop()
+                ' No later start takes over the port.
+                UI.ClearSettings()
             End Try
         End Using
     End Sub
