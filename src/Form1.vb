@@ -482,8 +482,9 @@ Public Class Form1
         Else
             Application.Exit()
         End If
-        ' Mono's DoEvents drops the quit that Application.Exit posts while the program pumps
-        ' messages itself (the start's progress bar, a request to FHEM), so End ends the program.
+        ' While the program pumps messages itself (start's progress bar, a request to FHEM), Mono
+        ' drops or holds back the quit of Application.Exit; End ends the program at once, before
+        ' the restarted copy counts this one.
         End
     End Sub
 
