@@ -468,13 +468,14 @@ Public Class Form1
 
     ''' <summary>
     ''' Ends the program cleanly; Restart says whether it was asked to start again. Stop, not
-    ''' Close, ends the server's loop: Mono's HttpListener goes on listening after Close.
+    ''' Close, ends the server's loop: Mono's HttpListener goes on listening after Close. A server
+    ''' that did not start (its port taken) throws on Stop, so only a started one is stopped.
     ''' </summary>
     Public Sub Application_Exit(ByVal Restart As Boolean)
         WinControl_IsCloseing = True
         Timer_FHEM.Stop()
         Camera_Stop()
-        If Server IsNot Nothing Then Server.Stop()
+        If WinControl_Server_IsStarted Then Server.Stop()
         NotifyIcon1.Visible = False
         Log_Write(Log_Const_GUI, "WinControl stop", True)
         If Restart Then

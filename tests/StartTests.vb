@@ -55,9 +55,14 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub MainWindow_Beenden_EndsProgram()
+    Public Sub MainWindow_Beenden_EndsProgram_AlsoWhenItsPortIsTaken()
         UI.ClearSettings()
         Funktionen.Registry_Write_Value_User(Funktionen.WinControl_Const_RegistryPath, "EULA", "1")
+        ' Another program holds the port, so the command server does not start.
+        Dim Port As Integer = UI.FreePort()
+        Funktionen.Registry_Write_Value_User_GUI(Funktionen.WinControl_Const_RegistryPath, "Server_ConnectPort", Port.ToString)
+        Dim Taken As New Net.Sockets.TcpListener(Net.IPAddress.Any, Port)
+        Taken.Start()
         Using Program As Process = UI.StartProgram("")
             Try
                 Assert.True(UI.ClickWindow("^Beenden$"))
@@ -65,6 +70,8 @@ Public Class StartTests
                 Assert.True(Program.WaitForExit(15000))
             Finally
                 UI.Stop(Program)
+                Taken.Stop()
+                UI.ClearSettings()
             End Try
         End Using
     End Sub
