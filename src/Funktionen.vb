@@ -2137,7 +2137,6 @@ Public Class Funktionen
 
 
             Dim TmpBuchstabe As String = ""
-            Dim TmpCounter_sub As Integer = 0
             For Each TmpBuchstabe_UCase As String In DriveInfoChange_SendInfo.ToArray
                 If TmpBuchstabe_UCase.Length >= 1 Then
                     TmpBuchstabe = TmpBuchstabe_UCase.Substring(0, 1)
@@ -2150,8 +2149,6 @@ Public Class Funktionen
 
                     DriveInfoChange_SendInfo.Remove(TmpBuchstabe_UCase)
                 End If
-
-                TmpCounter_sub = TmpCounter_sub + 1
             Next
         End If
     End Sub
