@@ -176,6 +176,7 @@ End Class
 Friend Module Repository
     Private ReadOnly Namespaces As New List(Of String)
     Private ReadOnly Classes As New Dictionary(Of String, List(Of Dictionary(Of String, String)))(StringComparer.OrdinalIgnoreCase)
+    Private ReadOnly Failures As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
     Private ReadOnly Select_ As New Regex("^\s*SELECT\s+(?<p>\*|\w+(\s*,\s*\w+)*)\s+FROM\s+(?<c>\w+)(\s+WHERE\s+(?<w>.+?))?\s*$", RegexOptions.IgnoreCase)
     Private ReadOnly Condition As New Regex("^(?<n>\w+)\s*=\s*'(?<v>(\\.|[^'\\])*)'(\s+AND\s+|$)", RegexOptions.IgnoreCase)
 
@@ -183,6 +184,10 @@ Friend Module Repository
         For Each Line As String In IO.File.ReadAllLines(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Repository).Assembly.Location), "WMI.txt"))
             If Line.Trim = "" OrElse Line.StartsWith("#") Then Continue For
             Dim Parts As String() = Line.Split({" "c}, 2)
+            If Parts.Length = 2 AndAlso Parts(1).StartsWith("!") Then
+                Failures(Parts(0)) = Parts(1).Substring(1)
+                Parts = {Parts(0)}
+            End If
             If Not Parts(0).Contains(":") Then
                 Namespaces.Add(Parts(0))
                 Continue For
@@ -210,6 +215,7 @@ Friend Module Repository
 
     Function Query(ByVal Namespace_ As String, ByVal Text As String) As ManagementObjectCollection
         If Not Namespaces.Contains(Namespace_, StringComparer.OrdinalIgnoreCase) AndAlso Namespace_.ToLower <> "root" Then Throw New ManagementException("Invalid namespace")
+        If Failures.ContainsKey(Namespace_) Then Throw New ManagementException(Failures(Namespace_))
         Dim Parsed As Match = Select_.Match(Text)
         If Not Parsed.Success Then Throw New ManagementException("Invalid query")
         Dim ClassName As String = Parsed.Groups("c").Value
@@ -228,6 +234,7 @@ Friend Module Repository
                 Return Result
         End Select
         If Not Classes.ContainsKey(Namespace_ & ":" & ClassName) Then Throw New ManagementException("Invalid class")
+        If Failures.ContainsKey(Namespace_ & ":" & ClassName) Then Throw New ManagementException(Failures(Namespace_ & ":" & ClassName))
 
         ' The WHERE part: conditions joined by AND, each property='value' with \\ and \' escaped.
         Dim Conditions As New List(Of KeyValuePair(Of String, String))
