@@ -19,7 +19,7 @@ Public Class WMIQuery
         CB_WMIQuery_Propertie.Enabled = False
         B_WMITest.Enabled = False
         Application.DoEvents()
-        B_WMIQuery.Enabled = True
+        B_WMIQuery.Enabled = CB_WMIQuery_Classes.Items.Count > 0
 
     End Sub
 
@@ -44,7 +44,7 @@ Public Class WMIQuery
         DGV_WMI_Query.Rows.Clear()
         DGV_WMI_Query.Columns.Clear()
         CB_WMIQuery_Classes.Enabled = True
-        B_WMIQuery.Enabled = True
+        B_WMIQuery.Enabled = CB_WMIQuery_Classes.Items.Count > 0
     End Sub
 
     Private Shared Function GetWmiNamespaces(ByVal root As String, ByVal IsSupNamespace As Boolean) As List(Of String)
@@ -107,29 +107,33 @@ Public Class WMIQuery
         Dim classesNonGeneric As New List(Of String)()
 
         'Query the namespace for all of the classes that it defines.
-        Dim classesCollection As ManagementObjectCollection = searcher.Get()
-        WMIQuery.TSP_Query.Maximum = classesCollection.Count
-        For Each wmiClass As ManagementClass In classesCollection
+        Try
+            Dim classesCollection As ManagementObjectCollection = searcher.Get()
+            WMIQuery.TSP_Query.Maximum = classesCollection.Count
+            For Each wmiClass As ManagementClass In classesCollection
 
-            ' ToString gives the object path, and the text after the colon is the class name, e.g.
-            ' "\\PC\root\cimv2:Win32_Process" gives "Win32_Process".
-            Dim sClassName As String = wmiClass.ToString().Split(":".ToCharArray()).GetValue(1)
+                ' ToString gives the object path, and the text after the colon is the class name, e.g.
+                ' "\\PC\root\cimv2:Win32_Process" gives "Win32_Process".
+                Dim sClassName As String = wmiClass.ToString().Split(":".ToCharArray()).GetValue(1)
 
-            ' System classes ("__", "CIM_", "MSFT_", the last two in any case) are left out of the
-            ' list, but each one still advances the progress bar.
-            If (Strings.Left(sClassName, 2) = "__") Or (Strings.Left(sClassName, 4).ToUpper = "CIM_") Or (Strings.Left(sClassName, 5).ToUpper = "MSFT_") Then ' System Class
+                ' System classes ("__", "CIM_", "MSFT_", the last two in any case) are left out of the
+                ' list, but each one still advances the progress bar.
+                If (Strings.Left(sClassName, 2) = "__") Or (Strings.Left(sClassName, 4).ToUpper = "CIM_") Or (Strings.Left(sClassName, 5).ToUpper = "MSFT_") Then ' System Class
 
-            Else
-                classesGeneric.Add(sClassName)
-            End If
+                Else
+                    classesGeneric.Add(sClassName)
+                End If
 
-            WMIQuery.TSP_Query.Value += 1
-            WMIQuery.TSSL_Query.Text = WMIQuery.TSP_Query.Value & "/" & WMIQuery.TSP_Query.Maximum
-            Application.DoEvents()
+                WMIQuery.TSP_Query.Value += 1
+                WMIQuery.TSSL_Query.Text = WMIQuery.TSP_Query.Value & "/" & WMIQuery.TSP_Query.Maximum
+                Application.DoEvents()
 
-        Next
+            Next
+            classesCollection.Dispose()
+        Catch ex As ManagementException
+            ' A namespace that this user may not open, or whose provider fails, lists no classes.
+        End Try
         searcher.Dispose()
-        classesCollection.Dispose()
 
         Return classesGeneric.OrderBy(Function(s As String) s).ToList()
 
@@ -148,9 +152,21 @@ Public Class WMIQuery
         TSSL_Query.Text = "0/0"
 
         Dim WMI_Query As New ManagementObjectSearcher(CB_WMIQuery_Namescape.SelectedValue.ToString, "SELECT * FROM " & CB_WMIQuery_Classes.SelectedValue.ToString)
-        Dim WMI_Query_Results = WMI_Query.Get
+        Dim WMI_Query_Results As ManagementObjectCollection
 
-        TSP_Query.Maximum = WMI_Query_Results.Count
+        Try
+            WMI_Query_Results = WMI_Query.Get
+            TSP_Query.Maximum = WMI_Query_Results.Count
+        Catch ex As ManagementException
+            ' A class whose provider refuses its instances: the error is shown and the choice is free again.
+            WMI_Query.Dispose()
+            MsgBox("Bei der Anfrage ist ein Fehler aufgetreten. " & vbNewLine & vbNewLine &
+                    "Error = " & ex.Message, MsgBoxStyle.Critical, "ERROR")
+            CB_WMIQuery_Namescape.Enabled = True
+            CB_WMIQuery_Classes.Enabled = True
+            B_WMIQuery.Enabled = True
+            Exit Sub
+        End Try
 
         'Wmi Class füllen
 
@@ -220,7 +236,8 @@ Public Class WMIQuery
         CB_WMIQuery_Namescape.Enabled = True
         CB_WMIQuery_Propertie.Enabled = True
         CB_WMIQuery_Classes.Enabled = True
-        B_WMITest.Enabled = True
+        ' Without instances there is no property to test.
+        B_WMITest.Enabled = CB_WMIQuery_Propertie.Items.Count > 0
 
     End Sub
 

@@ -111,6 +111,45 @@ Public Class WMITests
     End Sub
 
     <Fact>
+    Public Sub QueryWindow_StaysUsable_AfterANamespaceOrClassThatFails_AndAClassWithoutInstances()
+        Using FHEM As New FHEMStandIn
+            Dim Stage As Integer = 0
+            Assert.True(UI.Run(Sub() UI.MainWindow().Show(),
+                Function()
+                    Dim Window As WMIQuery = UI.OpenForm(Of WMIQuery)()
+                    Select Case Stage
+                        Case 0
+                            If Not FHEM.Ready() Then Return False
+                            If Window Is Nothing Then
+                                UI.MainWindow().B_WMI.PerformClick()
+                                Return False
+                            End If
+                            If Not Window.B_WMIQuery.Enabled OrElse Window.CB_WMIQuery_Namescape.Items.Count = 0 Then Return False
+                            ' A namespace that this user may not open lists no class to query.
+                            Window.CB_WMIQuery_Namescape.SelectedItem = "root\SECURITY"
+                            Assert.Equal(0, Window.CB_WMIQuery_Classes.Items.Count)
+                            Assert.False(Window.B_WMIQuery.Enabled)
+                            ' A class whose provider fails: its error is shown.
+                            Window.CB_WMIQuery_Namescape.SelectedItem = "root\WMI"
+                            Window.CB_WMIQuery_Classes.SelectedItem = "MSAcpi_ThermalZoneTemperature"
+                            Window.BeginInvoke(New MethodInvoker(Sub() Window.B_WMIQuery.PerformClick()))
+                            Stage = 1
+                        Case 1
+                            If UI.WaitForWindow("^ERROR$", 1) <> "" AndAlso UI.ClickWindow("^OK$", 1) Then Stage = 2
+                        Case 2
+                            If Not (Window.B_WMIQuery.Enabled AndAlso Window.CB_WMIQuery_Namescape.Enabled AndAlso Window.CB_WMIQuery_Classes.Enabled) Then Return False
+                            ' A class without instances has no property to test.
+                            Window.CB_WMIQuery_Namescape.SelectedItem = "root\CIMV2"
+                            Window.CB_WMIQuery_Classes.SelectedItem = "Win32_Battery"
+                            Window.B_WMIQuery.PerformClick()
+                            Return Not Window.B_WMITest.Enabled
+                    End Select
+                    Return False
+                End Function, 40000))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OnlyRowsThatAreOn_AreSent_AndADeletedRowLeavesTheRegistry()
         Dim Key As RegistryKey = Registry.CurrentUser.CreateSubKey(Funktionen.WinControl_Const_RegistryPath)
         Key.SetValue("WMI_an", "True;root\CIMV2;an;Version;Win32_OperatingSystem")
