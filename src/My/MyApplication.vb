@@ -23,6 +23,8 @@ Namespace My
                     result = Reflection.Assembly.Load(My.Resources.AWSSDK_Polly)
                 Case "AWSSDK.Core"
                     result = Reflection.Assembly.Load(My.Resources.AWSSDK_Core)
+                Case "DirectShowLib-2005"
+                    result = Reflection.Assembly.Load(My.Resources.DirectShowLib_2005)
                 Case Else
                     ' Nothing lets the runtime raise its usual load failure.
                     result = Nothing
