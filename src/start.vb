@@ -93,6 +93,7 @@ Public Class start
             If str_Argument = "SERVICE" Then
                 WinControl_Service_Argument = "SERVICE"
                 WinControl_IsRunningAsService = True
+                Exit For
             Else
                 WinControl_Service_Argument = ""
                 WinControl_IsRunningAsService = False
