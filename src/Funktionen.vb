@@ -1444,6 +1444,7 @@ Public Class Funktionen
                 Log_Write(Log_Const_TODO, "Send_Command = OK", True)
             Catch ex As Exception
                 Log_Write(Log_Const_TODO, "Send_Command ERROR=" & ex.Message, True)
+                Ret = False
             End Try
         Catch ex As Exception
 
@@ -1465,6 +1466,8 @@ Public Class Funktionen
             Try
                 tmpClient.UploadString(New Uri("http://" & WinControl_Var_Computername & ":8183/FHEM/SERVICECONFIGDELETE " & Send_Command), "")
             Catch ex As Exception
+                Log_Write(Log_Const_TODO, "Send_Command ERROR=" & ex.Message, True)
+                Ret = False
             End Try
         Catch ex As Exception
 
@@ -1585,13 +1588,15 @@ Public Class Funktionen
                 Dim Key As RegistryKey = Registry.CurrentUser.OpenSubKey(WinControl_Const_RegistryPath, True)
 
                 For Each valueName In Key.GetValueNames()
+                    FoundOs_Name = False
                     For Each TmpServicesName As String In Registry_String.Split(";")
-                        If UCase("service_" & TmpServicesName) <> UCase(valueName) Then
-                            If UCase(Left(valueName, 8)) = "SERVICE_" Then
-                                Key.DeleteValue(valueName)
-                            End If
+                        If UCase("service_" & TmpServicesName) = UCase(valueName) Then
+                            FoundOs_Name = True
                         End If
                     Next
+                    If Not FoundOs_Name And UCase(Left(valueName, 8)) = "SERVICE_" Then
+                        Key.DeleteValue(valueName)
+                    End If
                 Next
                 Key.Close()
                 Key.Dispose()
@@ -1679,13 +1684,15 @@ Public Class Funktionen
                 End If
 
                 For Each valueName In Key.GetValueNames()
+                    FoundOs_Name = False
                     For Each Tmp_ProcessName As String In Registry_String.Split(";")
-                        If UCase("process_" & Tmp_ProcessName) <> UCase(valueName) Then
-                            If UCase(Left(valueName, 8)) = "PROCESS_" Then
-                                Key.DeleteValue(valueName)
-                            End If
+                        If UCase("process_" & Tmp_ProcessName) = UCase(valueName) Then
+                            FoundOs_Name = True
                         End If
                     Next
+                    If Not FoundOs_Name And UCase(Left(valueName, 8)) = "PROCESS_" Then
+                        Key.DeleteValue(valueName)
+                    End If
                 Next
                 Key.Close()
                 Key.Dispose()
@@ -1867,7 +1874,7 @@ Public Class Funktionen
         End If
 
         Select Case TmpBattery.BatteryChargeStatus.ToString
-            Case "128"
+            Case BatteryChargeStatus.NoSystemBattery.ToString
                 Exit Sub
             Case Else
                 If Battery_LifePercent <> (TmpBattery.BatteryLifePercent * 100).ToString Then
@@ -2773,6 +2780,7 @@ Public Class Funktionen
             Threading.Thread.Sleep(100)
         End While
 
+        objConnection.Close()
         Return False
 
     End Function
@@ -3118,9 +3126,11 @@ Public Class Funktionen
 
                 mainKey0 = Registry.LocalMachine.OpenSubKey("Software", True)
                 mainKey0.CreateSubKey("SyvaNix")
+                mainKey0.Close()
 
                 mainKey1 = Registry.LocalMachine.OpenSubKey("Software\SyvaNix", True)
                 mainKey1.CreateSubKey("WinControl")
+                mainKey1.Close()
 
                 mainKey2 = Registry.LocalMachine.OpenSubKey(WinControl_Const_RegistryPath, True)
                 mainKey2.Close()
@@ -3146,9 +3156,11 @@ Public Class Funktionen
 
                 mainKey0 = Registry.CurrentUser.OpenSubKey("Software", True)
                 mainKey0.CreateSubKey("SyvaNix")
+                mainKey0.Close()
 
                 mainKey1 = Registry.CurrentUser.OpenSubKey("Software\SyvaNix", True)
                 mainKey1.CreateSubKey("WinControl")
+                mainKey1.Close()
 
                 mainKey2 = Registry.CurrentUser.OpenSubKey(WinControl_Const_RegistryPath, True)
                 mainKey2.Close()
@@ -3181,9 +3193,11 @@ Public Class Funktionen
 
             mainKey0 = Registry.CurrentUser.OpenSubKey("Software", True)
             mainKey0.CreateSubKey("SyvaNix")
+            mainKey0.Close()
 
             mainKey1 = Registry.CurrentUser.OpenSubKey("Software\SyvaNix", True)
             mainKey1.CreateSubKey("WinControl")
+            mainKey1.Close()
 
             mainKey2 = Registry.CurrentUser.OpenSubKey(WinControl_Const_RegistryPath, True)
             mainKey2.Close()
@@ -3218,9 +3232,11 @@ Public Class Funktionen
 
                 mainKey0 = Registry.LocalMachine.OpenSubKey("Software", True)
                 mainKey0.CreateSubKey("SyvaNix")
+                mainKey0.Close()
 
                 mainKey1 = Registry.LocalMachine.OpenSubKey("Software\SyvaNix", True)
                 mainKey1.CreateSubKey("WinControl")
+                mainKey1.Close()
 
                 mainKey2 = Registry.LocalMachine.OpenSubKey(WinControl_Const_RegistryPath, True)
                 mainKey2.Close()
@@ -3354,9 +3370,11 @@ Public Class Funktionen
 
             mainKey0 = Registry.Users.OpenSubKey("Software", True)
             mainKey0.CreateSubKey("SyvaNix")
+            mainKey0.Close()
 
             mainKey1 = Registry.Users.OpenSubKey("Software\SyvaNix", True)
             mainKey1.CreateSubKey("WinControl")
+            mainKey1.Close()
 
             mainKey2 = Registry.Users.OpenSubKey(WinControl_Const_RegistryPath, True)
             mainKey2.Close()
@@ -3426,7 +3444,7 @@ Public Class Funktionen
 
             ' Wenn am Anfang
             If fnd = 0 Then
-                ReplaceMoreString = NewString + GetString.Substring(Len(OldString), Len(ReplaceMoreString) - Len(OldString))
+                ReplaceMoreString = NewString + ReplaceMoreString.Substring(Len(OldString), Len(ReplaceMoreString) - Len(OldString))
             Else
                 ' String vor dem gefundenen Ausdruck aufbauen
                 sReturn = (ReplaceMoreString.Substring(0, fnd)) + NewString
