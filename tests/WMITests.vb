@@ -8,18 +8,25 @@ Public Class WMITests
         UI.SeedRegistry()
     End Sub
 
-    ''' <summary>
-    ''' Opens the WMI window with the main window's button and, once it lists the namespaces,
-    ''' queries the class, picks the property and selects the cells (row, column) that Pick names;
-    ''' then clicks Test, whose message box the poll answers. Returns Nothing until the window is ready.
-    ''' </summary>
-    Private Shared Function Query(ByVal Namespace_ As String, ByVal ClassName As String, ByVal Propertie As String, ByVal Pick As Func(Of DataGridView, IEnumerable(Of DataGridViewCell))) As WMIQuery
+    ''' <summary>The WMI window once it lists the namespaces, opened with the main window's button; Nothing until then.</summary>
+    Private Shared Function ReadyWindow() As WMIQuery
         Dim Window As WMIQuery = UI.OpenForm(Of WMIQuery)()
         If Window Is Nothing Then
             UI.MainWindow().B_WMI.PerformClick()
             Return Nothing
         End If
         If Not Window.B_WMIQuery.Enabled OrElse Window.CB_WMIQuery_Namescape.Items.Count = 0 Then Return Nothing
+        Return Window
+    End Function
+
+    ''' <summary>
+    ''' In the ready WMI window, queries the class, picks the property and selects the cells (row,
+    ''' column) that Pick names; then clicks Test, whose message box the poll answers. Returns
+    ''' Nothing until the window is ready.
+    ''' </summary>
+    Private Shared Function Query(ByVal Namespace_ As String, ByVal ClassName As String, ByVal Propertie As String, ByVal Pick As Func(Of DataGridView, IEnumerable(Of DataGridViewCell))) As WMIQuery
+        Dim Window As WMIQuery = ReadyWindow()
+        If Window Is Nothing Then Return Nothing
         Window.CB_WMIQuery_Namescape.SelectedItem = Namespace_
         Window.CB_WMIQuery_Classes.SelectedItem = ClassName
         Window.B_WMIQuery.PerformClick()
@@ -119,12 +126,7 @@ Public Class WMITests
                     Dim Window As WMIQuery = UI.OpenForm(Of WMIQuery)()
                     Select Case Stage
                         Case 0
-                            If Not FHEM.Ready() Then Return False
-                            If Window Is Nothing Then
-                                UI.MainWindow().B_WMI.PerformClick()
-                                Return False
-                            End If
-                            If Not Window.B_WMIQuery.Enabled OrElse Window.CB_WMIQuery_Namescape.Items.Count = 0 Then Return False
+                            If Not FHEM.Ready() OrElse ReadyWindow() Is Nothing Then Return False
                             ' A namespace that this user may not open lists no class to query.
                             Window.CB_WMIQuery_Namescape.SelectedItem = "root\SECURITY"
                             Assert.Equal(0, Window.CB_WMIQuery_Classes.Items.Count)
