@@ -1,7 +1,7 @@
 Imports System.Drawing
 
 ''' <summary>
-''' J12 camera: the camera window, pictures and motion. The camera is its stand-in
+''' Camera: the camera window, pictures and motion. The camera is its stand-in
 ''' (stubs/DirectShowLib-2005), whose frames are the newest picture in its folder.
 ''' </summary>
 Public Class CameraTests

@@ -1,4 +1,4 @@
-''' <summary>J5 command server: FHEM's requests reach the ToDo_ handlers through Form1's server.</summary>
+''' <summary>Command server: FHEM's requests reach the ToDo_ handlers through Form1's server.</summary>
 Public Class CommandServerTests
 
     Public Sub New()

@@ -1,4 +1,4 @@
-''' <summary>J3 main window, J4 FHEM link and J16 support report, through Form1 as the program shows it.</summary>
+''' <summary>Main window, FHEM link and support report, through Form1 as the program shows it.</summary>
 Public Class FHEMLinkTests
 
     Private Shared Function Connected() As Boolean

@@ -1,6 +1,6 @@
 Imports Microsoft.Win32
 
-''' <summary>J10 monitoring: the checks that Form1's timer runs, at their own pace, through the program's command server.</summary>
+''' <summary>Monitoring: the checks that Form1's timer runs, at their own pace, through the program's command server.</summary>
 Public Class MonitoringTests
 
     Public Sub New()

@@ -1,7 +1,7 @@
 Imports Microsoft.Win32
 
 ''' <summary>
-''' J14 the service (install, SERVICE mode forwarding, config through the service) and J15 the
+''' The service (install, SERVICE mode forwarding, config through the service) and the
 ''' self-update, with the files that the FHEM stand-in serves under /fhem/winconnect/.
 ''' </summary>
 Public Class ServiceTests

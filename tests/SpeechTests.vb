@@ -1,7 +1,7 @@
 Imports Microsoft.Win32
 
 ''' <summary>
-''' J9 ttsmsg with the Microsoft, Google and Amazon voices, J11 speech commands; the sound goes to
+''' Ttsmsg with the Microsoft, Google and Amazon voices, speech commands; the sound goes to
 ''' the sound-card stand-in (stubs/Sound), Google's service is its stand-in (stubs/GoogleTTS).
 ''' </summary>
 Public Class SpeechTests

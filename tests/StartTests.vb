@@ -1,6 +1,6 @@
 Imports Microsoft.Win32
 
-''' <summary>J1 start and J2 licence gate, through start's own Load as the program shows it.</summary>
+''' <summary>Start and licence gate, through start's own Load as the program shows it.</summary>
 Public Class StartTests
 
     Public Sub New()

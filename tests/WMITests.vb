@@ -1,6 +1,6 @@
 Imports Microsoft.Win32
 
-''' <summary>J17 the WMI window and the main window's WMI list, J6 brightness, through the WMI stand-in.</summary>
+''' <summary>The WMI window and the main window's WMI list, brightness, through the WMI stand-in.</summary>
 Public Class WMITests
 
     Public Sub New()
