@@ -1561,21 +1561,21 @@ Public Class Funktionen
         End If
 
 
-        Dim FoundOs_Name As Boolean = False
+        Dim Found_Name As Boolean = False
 
         If Clean_Services = True Then
             For Each FHEM_ReadingName As String In FHEM_GET_SendToFHEM("list", "Check_Services").Split(" ")
-                FoundOs_Name = False
+                Found_Name = False
                 If UCase(Left(FHEM_ReadingName, 8)) = "SERVICE_" Then
 
                     For Each TmpServicesName As String In Registry_String.Split(";")
                         If UCase("service_" & TmpServicesName) = UCase(FHEM_ReadingName) Then
-                            FoundOs_Name = True
+                            Found_Name = True
                             Exit For
                         End If
                     Next
 
-                    If Not FoundOs_Name Then
+                    If Not Found_Name Then
                         FHEM_GET_SendToFHEM("deletereading", FHEM_ReadingName)
                     End If
 
@@ -1588,13 +1588,13 @@ Public Class Funktionen
                 Dim Key As RegistryKey = Registry.CurrentUser.OpenSubKey(WinControl_Const_RegistryPath, True)
 
                 For Each valueName In Key.GetValueNames()
-                    FoundOs_Name = False
+                    Found_Name = False
                     For Each TmpServicesName As String In Registry_String.Split(";")
                         If UCase("service_" & TmpServicesName) = UCase(valueName) Then
-                            FoundOs_Name = True
+                            Found_Name = True
                         End If
                     Next
-                    If Not FoundOs_Name And UCase(Left(valueName, 8)) = "SERVICE_" Then
+                    If Not Found_Name And UCase(Left(valueName, 8)) = "SERVICE_" Then
                         Key.DeleteValue(valueName)
                     End If
                 Next
@@ -1646,12 +1646,12 @@ Public Class Funktionen
 
 
         Dim Process_Count As Integer = 0
-        Dim FoundOs_Name As Boolean = False
+        Dim Found_Name As Boolean = False
 
 
         If Clean_Processes = True Then
             For Each FHEM_ReadingName As String In FHEM_GET_SendToFHEM("list", "Check_Process").Split(" ")
-                FoundOs_Name = False
+                Found_Name = False
                 If UCase(Left(FHEM_ReadingName, 8)) = "PROCESS_" Then
 
                     For Each Tmp_ProcessName As String In Registry_String.Split(";")
@@ -1659,12 +1659,12 @@ Public Class Funktionen
                             Tmp_ProcessName = Tmp_ProcessName.Substring(0, Tmp_ProcessName.Length - 4)
                         End If
                         If UCase("process_" & Tmp_ProcessName) = UCase(FHEM_ReadingName) Then
-                            FoundOs_Name = True
+                            Found_Name = True
                             Exit For
                         End If
                     Next
 
-                    If Not FoundOs_Name Then
+                    If Not Found_Name Then
                         FHEM_GET_SendToFHEM("deletereading", FHEM_ReadingName)
                     End If
                 End If
@@ -1684,13 +1684,13 @@ Public Class Funktionen
                 End If
 
                 For Each valueName In Key.GetValueNames()
-                    FoundOs_Name = False
+                    Found_Name = False
                     For Each Tmp_ProcessName As String In Registry_String.Split(";")
                         If UCase("process_" & Tmp_ProcessName) = UCase(valueName) Then
-                            FoundOs_Name = True
+                            Found_Name = True
                         End If
                     Next
-                    If Not FoundOs_Name And UCase(Left(valueName, 8)) = "PROCESS_" Then
+                    If Not Found_Name And UCase(Left(valueName, 8)) = "PROCESS_" Then
                         Key.DeleteValue(valueName)
                     End If
                 Next
@@ -2031,87 +2031,87 @@ Public Class Funktionen
         If DateDiff(DateInterval.Second, DriveInfoChange_LastDate, DateTime.Now) > 10 Then
             DriveInfoChange_LastDate = DateTime.Now
             Dim TmpCounter As Integer = 0
-            Dim TmpBildschirmPosition As String = ""
-            Dim TmpDrive_State As String = ""
+            Dim TmpDrive_LastInfo As String = ""
+            Dim TmpDrive_Letter As String = ""
             Dim TmpChange As Boolean = False
             Dim TmpDrive_Info As String = ""
 
             For Each DriveVar As DriveInfo In System.IO.DriveInfo.GetDrives
 
-                TmpDrive_State = DriveVar.Name.Substring(0, 1)
-                TmpBildschirmPosition = ""
+                TmpDrive_Letter = DriveVar.Name.Substring(0, 1)
+                TmpDrive_LastInfo = ""
 
                 For Each TmpBuf_Name As String In DriveInfoChange_SendInfo
-                    If TmpBuf_Name.Substring(0, 1) = TmpDrive_State Then
-                        TmpBildschirmPosition = TmpBuf_Name
+                    If TmpBuf_Name.Substring(0, 1) = TmpDrive_Letter Then
+                        TmpDrive_LastInfo = TmpBuf_Name
                     End If
                 Next
 
                 If DriveVar.IsReady Then
-                    TmpDrive_Info = TmpDrive_State & ";" & DriveVar.VolumeLabel & ";" & Format(CDbl(DriveVar.TotalSize / 1024 / 1024), ".") & ";" & Format(CDbl((DriveVar.TotalSize - DriveVar.AvailableFreeSpace) / 1024 / 1024), ".") & ";" & Format(CDbl(DriveVar.AvailableFreeSpace / 1024 / 1024), ".") & ";" & DriveVar.DriveFormat & ";" & DriveVar.DriveType.ToString
+                    TmpDrive_Info = TmpDrive_Letter & ";" & DriveVar.VolumeLabel & ";" & Format(CDbl(DriveVar.TotalSize / 1024 / 1024), ".") & ";" & Format(CDbl((DriveVar.TotalSize - DriveVar.AvailableFreeSpace) / 1024 / 1024), ".") & ";" & Format(CDbl(DriveVar.AvailableFreeSpace / 1024 / 1024), ".") & ";" & DriveVar.DriveFormat & ";" & DriveVar.DriveType.ToString
 
-                    If TmpBildschirmPosition = "" Then
+                    If TmpDrive_LastInfo = "" Then
                         If DriveVar.DriveType.ToString.ToLower = "Network".ToLower Then
-                            FHEM_SET("drive_" & TmpDrive_State & "_Label", "-", "")
+                            FHEM_SET("drive_" & TmpDrive_Letter & "_Label", "-", "")
                         Else
-                            FHEM_SET("drive_" & TmpDrive_State & "_Label", DriveVar.VolumeLabel, "")
+                            FHEM_SET("drive_" & TmpDrive_Letter & "_Label", DriveVar.VolumeLabel, "")
                         End If
 
-                        FHEM_SET("drive_" & TmpDrive_State & "_Space_Total", Format(CDbl(DriveVar.TotalSize / 1024 / 1024), "."))
-                        FHEM_SET("drive_" & TmpDrive_State & "_Space_Used", Format(CDbl((DriveVar.TotalSize - DriveVar.AvailableFreeSpace) / 1024 / 1024), "."))
-                        FHEM_SET("drive_" & TmpDrive_State & "_Space_AvailableFree", Format(CDbl(DriveVar.AvailableFreeSpace / 1024 / 1024), "."))
-                        FHEM_SET("drive_" & TmpDrive_State & "_Format", DriveVar.DriveFormat)
-                        FHEM_SET("drive_" & TmpDrive_State & "_Type", DriveVar.DriveType.ToString)
+                        FHEM_SET("drive_" & TmpDrive_Letter & "_Space_Total", Format(CDbl(DriveVar.TotalSize / 1024 / 1024), "."))
+                        FHEM_SET("drive_" & TmpDrive_Letter & "_Space_Used", Format(CDbl((DriveVar.TotalSize - DriveVar.AvailableFreeSpace) / 1024 / 1024), "."))
+                        FHEM_SET("drive_" & TmpDrive_Letter & "_Space_AvailableFree", Format(CDbl(DriveVar.AvailableFreeSpace / 1024 / 1024), "."))
+                        FHEM_SET("drive_" & TmpDrive_Letter & "_Format", DriveVar.DriveFormat)
+                        FHEM_SET("drive_" & TmpDrive_Letter & "_Type", DriveVar.DriveType.ToString)
 
                         DriveInfoChange_SendInfo.Add(TmpDrive_Info)
                     Else
-                        If TmpBildschirmPosition <> TmpDrive_Info Then
+                        If TmpDrive_LastInfo <> TmpDrive_Info Then
                             TmpChange = False
-                            If TmpBildschirmPosition.Split(";").GetValue(0) <> TmpDrive_State Then
+                            If TmpDrive_LastInfo.Split(";").GetValue(0) <> TmpDrive_Letter Then
                                 ' Drive Letter Change
                                 TmpChange = True
                             End If
 
                             If DriveVar.DriveType.ToString.ToLower <> "Network".ToLower Then
                                 ' Drive Lable
-                                If TmpBildschirmPosition.Split(";").GetValue(1) <> DriveVar.VolumeLabel Then
+                                If TmpDrive_LastInfo.Split(";").GetValue(1) <> DriveVar.VolumeLabel Then
                                     TmpChange = True
-                                    FHEM_SET("drive_" & TmpDrive_State & "_Label", DriveVar.VolumeLabel, "")
+                                    FHEM_SET("drive_" & TmpDrive_Letter & "_Label", DriveVar.VolumeLabel, "")
                                 End If
                             End If
 
                             ' File System
-                            If TmpBildschirmPosition.Split(";").GetValue(5) <> DriveVar.DriveFormat Then
+                            If TmpDrive_LastInfo.Split(";").GetValue(5) <> DriveVar.DriveFormat Then
                                 TmpChange = True
-                                FHEM_SET("drive_" & TmpDrive_State & "_Format", DriveVar.DriveFormat, "")
+                                FHEM_SET("drive_" & TmpDrive_Letter & "_Format", DriveVar.DriveFormat, "")
                             End If
-                            If TmpBildschirmPosition.Split(";").GetValue(6) <> DriveVar.DriveType.ToString Then
+                            If TmpDrive_LastInfo.Split(";").GetValue(6) <> DriveVar.DriveType.ToString Then
                                 TmpChange = True
-                                FHEM_SET("drive_" & TmpDrive_State & "_Type", DriveVar.DriveType.ToString, "")
+                                FHEM_SET("drive_" & TmpDrive_Letter & "_Type", DriveVar.DriveType.ToString, "")
                             End If
 
 
                             ' Total Space
-                            If CInt(TmpBildschirmPosition.Split(";").GetValue(2)) - CInt(Format(CDbl(DriveVar.TotalSize / 1024 / 1024), ".")) <> 0 Then
+                            If CInt(TmpDrive_LastInfo.Split(";").GetValue(2)) - CInt(Format(CDbl(DriveVar.TotalSize / 1024 / 1024), ".")) <> 0 Then
                                 TmpChange = True
-                                FHEM_SET("drive_" & TmpDrive_State & "_Space_Total", Format(CDbl(DriveVar.TotalSize / 1024 / 1024), "."))
+                                FHEM_SET("drive_" & TmpDrive_Letter & "_Space_Total", Format(CDbl(DriveVar.TotalSize / 1024 / 1024), "."))
                             End If
 
                             ' Space Used
-                            Dim used_check1 As Integer = CInt(TmpBildschirmPosition.Split(";").GetValue(3)) - CInt(Format(CDbl((DriveVar.TotalSize - DriveVar.AvailableFreeSpace) / 1024 / 1024), "."))
-                            If used_check1 < 0 Then
-                                used_check1 = used_check1 * -1
+                            Dim used_check As Integer = CInt(TmpDrive_LastInfo.Split(";").GetValue(3)) - CInt(Format(CDbl((DriveVar.TotalSize - DriveVar.AvailableFreeSpace) / 1024 / 1024), "."))
+                            If used_check < 0 Then
+                                used_check = used_check * -1
                             End If
-                            Select Case used_check1
+                            Select Case used_check
                                 Case 0
                                     ' Nothing
                                 Case Is > 10
                                     TmpChange = True
-                                    FHEM_SET("drive_" & TmpDrive_State & "_Space_Used", Format(CDbl((DriveVar.TotalSize - DriveVar.AvailableFreeSpace) / 1024 / 1024), "."))
+                                    FHEM_SET("drive_" & TmpDrive_Letter & "_Space_Used", Format(CDbl((DriveVar.TotalSize - DriveVar.AvailableFreeSpace) / 1024 / 1024), "."))
                             End Select
 
                             ' Space available
-                            Dim available_check As Integer = CInt(TmpBildschirmPosition.Split(";").GetValue(3)) - CInt(Format(CDbl((DriveVar.TotalSize - DriveVar.AvailableFreeSpace) / 1024 / 1024), "."))
+                            Dim available_check As Integer = CInt(TmpDrive_LastInfo.Split(";").GetValue(3)) - CInt(Format(CDbl((DriveVar.TotalSize - DriveVar.AvailableFreeSpace) / 1024 / 1024), "."))
                             If available_check < 0 Then
                                 available_check = available_check * -1
                             End If
@@ -2120,13 +2120,13 @@ Public Class Funktionen
                                     ' Nothing
                                 Case Is > 10
                                     TmpChange = True
-                                    FHEM_SET("drive_" & TmpDrive_State & "_Space_AvailableFree", Format(CDbl(DriveVar.AvailableFreeSpace / 1024 / 1024), "."))
+                                    FHEM_SET("drive_" & TmpDrive_Letter & "_Space_AvailableFree", Format(CDbl(DriveVar.AvailableFreeSpace / 1024 / 1024), "."))
                             End Select
 
                             If TmpChange Then
                                 TmpCounter = 0
                                 For Each TmpBuf_Name As String In DriveInfoChange_SendInfo
-                                    If TmpBuf_Name.Substring(0, 1) = TmpDrive_State Then
+                                    If TmpBuf_Name.Substring(0, 1) = TmpDrive_Letter Then
                                         DriveInfoChange_SendInfo.RemoveAt(TmpCounter)
                                         Exit For
                                     End If
@@ -2144,17 +2144,17 @@ Public Class Funktionen
 
 
             Dim TmpBuchstabe As String = ""
-            For Each TmpBuchstabe_UCase As String In DriveInfoChange_SendInfo.ToArray
-                If TmpBuchstabe_UCase.Length >= 1 Then
-                    TmpBuchstabe = TmpBuchstabe_UCase.Substring(0, 1)
+            For Each TmpDrive_SendInfo As String In DriveInfoChange_SendInfo.ToArray
+                If TmpDrive_SendInfo.Length >= 1 Then
+                    TmpBuchstabe = TmpDrive_SendInfo.Substring(0, 1)
                 End If
 
                 If Not IO.Directory.Exists(TmpBuchstabe & ":\") Then
-                    Log_Write(Log_Const_Config, "Drive_Array_Letter DELETE=" & TmpBuchstabe_UCase, True)
+                    Log_Write(Log_Const_Config, "Drive_Array_Letter DELETE=" & TmpDrive_SendInfo, True)
 
                     FHEM_Readings_Delete("drive_" & TmpBuchstabe & "_", "delete drive " & TmpBuchstabe)
 
-                    DriveInfoChange_SendInfo.Remove(TmpBuchstabe_UCase)
+                    DriveInfoChange_SendInfo.Remove(TmpDrive_SendInfo)
                 End If
             Next
         End If
@@ -2521,49 +2521,49 @@ Public Class Funktionen
         End If
 
 
-        Dim UpdateDateiFehler As String = ""
+        Dim UpdateDateiInhalt As String = ""
         If WinControl_IsRunningAsService Then
             UpdateFileShell = Application.StartupPath & "\update_wincontrol_service.cmd"
 
-            UpdateDateiFehler = UpdateDateiFehler & "timeout 1" & vbNewLine
-            UpdateDateiFehler = UpdateDateiFehler & "net stop WinControlService" & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "timeout 1" & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "net stop WinControlService" & vbNewLine
 
-            UpdateDateiFehler = UpdateDateiFehler & "timeout 2" & vbNewLine
-            UpdateDateiFehler = UpdateDateiFehler & "copy " & Chr(34) & UpdateFileNeuGUI & Chr(34) & " " & Chr(34) & UpdateFileAktuellGUI & Chr(34) & vbNewLine
-            UpdateDateiFehler = UpdateDateiFehler & "copy " & Chr(34) & UpdateFileNeuService & Chr(34) & " " & Chr(34) & UpdateFileAktuellService & Chr(34) & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "timeout 2" & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "copy " & Chr(34) & UpdateFileNeuGUI & Chr(34) & " " & Chr(34) & UpdateFileAktuellGUI & Chr(34) & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "copy " & Chr(34) & UpdateFileNeuService & Chr(34) & " " & Chr(34) & UpdateFileAktuellService & Chr(34) & vbNewLine
 
-            UpdateDateiFehler = UpdateDateiFehler & "timeout 5" & vbNewLine
-            UpdateDateiFehler = UpdateDateiFehler & "net start WinControlService" & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "timeout 5" & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "net start WinControlService" & vbNewLine
 
-            UpdateDateiFehler = UpdateDateiFehler & "del " & Chr(34) & UpdateFileNeuService & Chr(34) & vbNewLine
-            UpdateDateiFehler = UpdateDateiFehler & "del " & Chr(34) & UpdateFileNeuGUI & Chr(34) & vbNewLine
-            UpdateDateiFehler = UpdateDateiFehler & "del " & Chr(34) & UpdateFileShell & Chr(34) & vbNewLine
-            UpdateDateiFehler = UpdateDateiFehler & "exit" & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "del " & Chr(34) & UpdateFileNeuService & Chr(34) & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "del " & Chr(34) & UpdateFileNeuGUI & Chr(34) & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "del " & Chr(34) & UpdateFileShell & Chr(34) & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "exit" & vbNewLine
         Else
-            UpdateDateiFehler = UpdateDateiFehler & "timeout 5" & vbNewLine
-            UpdateDateiFehler = UpdateDateiFehler & "taskkill /IM wincontrol.exe /F" & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "timeout 5" & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "taskkill /IM wincontrol.exe /F" & vbNewLine
 
-            UpdateDateiFehler = UpdateDateiFehler & "timeout 2" & vbNewLine
-            UpdateDateiFehler = UpdateDateiFehler & "copy " & Chr(34) & UpdateFileNeuGUI & Chr(34) & " " & Chr(34) & UpdateFileAktuellGUI & Chr(34) & vbNewLine
-            UpdateDateiFehler = UpdateDateiFehler & "copy " & Chr(34) & UpdateFileNeuService & Chr(34) & " " & Chr(34) & UpdateFileAktuellService & Chr(34) & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "timeout 2" & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "copy " & Chr(34) & UpdateFileNeuGUI & Chr(34) & " " & Chr(34) & UpdateFileAktuellGUI & Chr(34) & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "copy " & Chr(34) & UpdateFileNeuService & Chr(34) & " " & Chr(34) & UpdateFileAktuellService & Chr(34) & vbNewLine
 
-            UpdateDateiFehler = UpdateDateiFehler & "timeout 5" & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "timeout 5" & vbNewLine
             If WinControl_IsGuiShow = False Then
-                UpdateDateiFehler = UpdateDateiFehler & "start " & Chr(34) & "wincontrol" & Chr(34) & " /MIN /B " & Chr(34) & UpdateFileAktuellGUI & Chr(34) & vbNewLine
+                UpdateDateiInhalt = UpdateDateiInhalt & "start " & Chr(34) & "wincontrol" & Chr(34) & " /MIN /B " & Chr(34) & UpdateFileAktuellGUI & Chr(34) & vbNewLine
             Else
-                UpdateDateiFehler = UpdateDateiFehler & "start " & Chr(34) & "wincontrol" & Chr(34) & " /B " & Chr(34) & UpdateFileAktuellGUI & Chr(34) & vbNewLine
+                UpdateDateiInhalt = UpdateDateiInhalt & "start " & Chr(34) & "wincontrol" & Chr(34) & " /B " & Chr(34) & UpdateFileAktuellGUI & Chr(34) & vbNewLine
             End If
 
-            UpdateDateiFehler = UpdateDateiFehler & "del " & Chr(34) & UpdateFileNeuGUI & Chr(34) & vbNewLine
-            UpdateDateiFehler = UpdateDateiFehler & "del " & Chr(34) & UpdateFileShell & Chr(34) & vbNewLine
-            UpdateDateiFehler = UpdateDateiFehler & "exit" & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "del " & Chr(34) & UpdateFileNeuGUI & Chr(34) & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "del " & Chr(34) & UpdateFileShell & Chr(34) & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "exit" & vbNewLine
         End If
 
 
         Try
             Dim fs As FileStream = New FileStream(UpdateFileShell, FileMode.OpenOrCreate)
             Dim writer As StreamWriter = New StreamWriter(fs)
-            writer.Write(UpdateDateiFehler)
+            writer.Write(UpdateDateiInhalt)
             writer.Close()
         Catch ex As Exception
             Log_Write(Log_Const_Modul, "FHEM_GETWinconnect: ERROR create update file", True)
@@ -2609,31 +2609,31 @@ Public Class Funktionen
         End Try
 
 
-        Dim UpdateDateiFehler As String = ""
+        Dim UpdateDateiInhalt As String = ""
 
-        UpdateDateiFehler = UpdateDateiFehler & ":WaitForServiceUpdate " & vbNewLine
-        UpdateDateiFehler = UpdateDateiFehler & "IF EXIST " & Chr(34) & Application.StartupPath & "\update_wincontrol_service.cmd" & Chr(34) & " (" & vbNewLine
-        UpdateDateiFehler = UpdateDateiFehler & "    timeout 1" & vbNewLine
-        UpdateDateiFehler = UpdateDateiFehler & "    goto :WaitForServiceUpdate" & vbNewLine
-        UpdateDateiFehler = UpdateDateiFehler & ")" & vbNewLine
+        UpdateDateiInhalt = UpdateDateiInhalt & ":WaitForServiceUpdate " & vbNewLine
+        UpdateDateiInhalt = UpdateDateiInhalt & "IF EXIST " & Chr(34) & Application.StartupPath & "\update_wincontrol_service.cmd" & Chr(34) & " (" & vbNewLine
+        UpdateDateiInhalt = UpdateDateiInhalt & "    timeout 1" & vbNewLine
+        UpdateDateiInhalt = UpdateDateiInhalt & "    goto :WaitForServiceUpdate" & vbNewLine
+        UpdateDateiInhalt = UpdateDateiInhalt & ")" & vbNewLine
 
-        UpdateDateiFehler = UpdateDateiFehler & "timeout 2" & vbNewLine
-        UpdateDateiFehler = UpdateDateiFehler & "copy " & Chr(34) & UpdateFileNeuGUI & Chr(34) & " " & Chr(34) & UpdateFileAktuellGUI & Chr(34) & vbNewLine
+        UpdateDateiInhalt = UpdateDateiInhalt & "timeout 2" & vbNewLine
+        UpdateDateiInhalt = UpdateDateiInhalt & "copy " & Chr(34) & UpdateFileNeuGUI & Chr(34) & " " & Chr(34) & UpdateFileAktuellGUI & Chr(34) & vbNewLine
 
-        UpdateDateiFehler = UpdateDateiFehler & "timeout 5" & vbNewLine
+        UpdateDateiInhalt = UpdateDateiInhalt & "timeout 5" & vbNewLine
         If WinControl_IsGuiShow = False Then
-            UpdateDateiFehler = UpdateDateiFehler & "start " & Chr(34) & "wincontrol" & Chr(34) & " /MIN /B " & Chr(34) & UpdateFileAktuellGUI & Chr(34) & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "start " & Chr(34) & "wincontrol" & Chr(34) & " /MIN /B " & Chr(34) & UpdateFileAktuellGUI & Chr(34) & vbNewLine
         Else
-            UpdateDateiFehler = UpdateDateiFehler & "start " & Chr(34) & "wincontrol" & Chr(34) & " /B " & Chr(34) & UpdateFileAktuellGUI & Chr(34) & vbNewLine
+            UpdateDateiInhalt = UpdateDateiInhalt & "start " & Chr(34) & "wincontrol" & Chr(34) & " /B " & Chr(34) & UpdateFileAktuellGUI & Chr(34) & vbNewLine
         End If
 
-        UpdateDateiFehler = UpdateDateiFehler & "del " & Chr(34) & UpdateFileShell & Chr(34) & vbNewLine
-        UpdateDateiFehler = UpdateDateiFehler & "exit" & vbNewLine
+        UpdateDateiInhalt = UpdateDateiInhalt & "del " & Chr(34) & UpdateFileShell & Chr(34) & vbNewLine
+        UpdateDateiInhalt = UpdateDateiInhalt & "exit" & vbNewLine
 
         Try
             Dim fs As FileStream = New FileStream(UpdateFileShell, FileMode.OpenOrCreate)
             Dim writer As StreamWriter = New StreamWriter(fs)
-            writer.Write(UpdateDateiFehler)
+            writer.Write(UpdateDateiInhalt)
             writer.Close()
         Catch ex As Exception
             Log_Write(Log_Const_Modul, "FHEM_GETWinconnect: ERROR create update file", True)
@@ -3466,7 +3466,7 @@ Public Class Funktionen
         Dim keyArray() As Byte = Encoding.ASCII.GetBytes("KEY_PLACEHOLDER_24_BYTES")
         Dim initVecArray() As Byte = Encoding.ASCII.GetBytes("IV_PLACE")
         Dim cipherTextBytes() As Byte = Nothing
-        Dim tripleAesCryptoServiceProvider As TripleDESCryptoServiceProvider = Nothing
+        Dim tripleDesCryptoServiceProvider As TripleDESCryptoServiceProvider = Nothing
         Dim encrypt As ICryptoTransform = Nothing
         Dim memoryStream As MemoryStream = Nothing
         Dim cryptoStream As CryptoStream = Nothing
@@ -3497,8 +3497,8 @@ Public Class Funktionen
 
         inputTextBytes = New UTF8Encoding().GetBytes(plainText)
 
-        tripleAesCryptoServiceProvider = New TripleDESCryptoServiceProvider()
-        encrypt = tripleAesCryptoServiceProvider.CreateEncryptor(keyArray, initVecArray)
+        tripleDesCryptoServiceProvider = New TripleDESCryptoServiceProvider()
+        encrypt = tripleDesCryptoServiceProvider.CreateEncryptor(keyArray, initVecArray)
 
         memoryStream = New MemoryStream()
         cryptoStream = New CryptoStream(memoryStream, encrypt, CryptoStreamMode.Write)
@@ -3525,8 +3525,8 @@ Public Class Funktionen
         Dim keyArray() As Byte = Encoding.ASCII.GetBytes("KEY_PLACEHOLDER_24_BYTES")
         Dim initVecArray() As Byte = Encoding.ASCII.GetBytes("IV_PLACE")
         Dim cipherTextBytes() As Byte = Nothing
-        Dim tripleAesCryptoServiceProvider As TripleDESCryptoServiceProvider = Nothing
-        Dim encrypt As ICryptoTransform = Nothing
+        Dim tripleDesCryptoServiceProvider As TripleDESCryptoServiceProvider = Nothing
+        Dim decrypt As ICryptoTransform = Nothing
         Dim memoryStream As MemoryStream = Nothing
         Dim cryptoStream As CryptoStream = Nothing
         Dim inputTextBytes() As Byte = Nothing
@@ -3557,11 +3557,11 @@ Public Class Funktionen
         Dim decryptedTextString As String = Nothing
 
         Dim encoding2 = New System.Text.UTF8Encoding()
-        tripleAesCryptoServiceProvider = New TripleDESCryptoServiceProvider()
-        encrypt = tripleAesCryptoServiceProvider.CreateDecryptor(keyArray, initVecArray)
+        tripleDesCryptoServiceProvider = New TripleDESCryptoServiceProvider()
+        decrypt = tripleDesCryptoServiceProvider.CreateDecryptor(keyArray, initVecArray)
 
         memoryStream = New MemoryStream()
-        cryptoStream = New CryptoStream(memoryStream, encrypt, CryptoStreamMode.Write)
+        cryptoStream = New CryptoStream(memoryStream, decrypt, CryptoStreamMode.Write)
         cryptoStream.Write(inputTextBytes, 0, inputTextBytes.Length)
         cryptoStream.FlushFinalBlock()
 
