@@ -400,8 +400,6 @@ Public Class Funktionen
             iTmpPos = iTmpPos + 1
         Next
 
-        Dim myProcess As New Process()
-
         Try
             If ShowFile = True Then
                 ShellExecute(0, "open", PreparsedCommand)
@@ -1359,7 +1357,7 @@ Public Class Funktionen
 
             For Each SubKeyName As String In mainKey1.GetSubKeyNames
                 If SubKeyName.Length > 20 Then
-                    R_Port = RegistryReadValue_Users(SubKeyName & "\Software\SyvaNix\WinControl", "Server_ConnectPort").ToLower
+                    R_Port = RegistryReadValue_Users(SubKeyName & "\" & WinControl_Const_RegistryPath, "Server_ConnectPort").ToLower
                     R_Name = RegistryReadValue_Users(SubKeyName & "\Volatile Environment", "USERNAME")
 
                     If UseUserName = "" Then
@@ -2048,7 +2046,7 @@ Public Class Funktionen
                 Next
 
                 If DriveVar.IsReady Then
-                    TmpDrive_Info = TmpDrive_Letter & ";" & DriveVar.VolumeLabel & ";" & Format(CDbl(DriveVar.TotalSize / 1024 / 1024), ".") & ";" & Format(CDbl((DriveVar.TotalSize - DriveVar.AvailableFreeSpace) / 1024 / 1024), ".") & ";" & Format(CDbl(DriveVar.AvailableFreeSpace / 1024 / 1024), ".") & ";" & DriveVar.DriveFormat & ";" & DriveVar.DriveType.ToString
+                    TmpDrive_Info = TmpDrive_Letter & ";" & DriveVar.VolumeLabel & ";" & Format(DriveVar.TotalSize / 1024 / 1024, ".") & ";" & Format((DriveVar.TotalSize - DriveVar.AvailableFreeSpace) / 1024 / 1024, ".") & ";" & Format(DriveVar.AvailableFreeSpace / 1024 / 1024, ".") & ";" & DriveVar.DriveFormat & ";" & DriveVar.DriveType.ToString
 
                     If TmpDrive_LastInfo = "" Then
                         If DriveVar.DriveType.ToString.ToLower = "Network".ToLower Then
@@ -2057,9 +2055,9 @@ Public Class Funktionen
                             FHEM_SET("drive_" & TmpDrive_Letter & "_Label", DriveVar.VolumeLabel, "")
                         End If
 
-                        FHEM_SET("drive_" & TmpDrive_Letter & "_Space_Total", Format(CDbl(DriveVar.TotalSize / 1024 / 1024), "."))
-                        FHEM_SET("drive_" & TmpDrive_Letter & "_Space_Used", Format(CDbl((DriveVar.TotalSize - DriveVar.AvailableFreeSpace) / 1024 / 1024), "."))
-                        FHEM_SET("drive_" & TmpDrive_Letter & "_Space_AvailableFree", Format(CDbl(DriveVar.AvailableFreeSpace / 1024 / 1024), "."))
+                        FHEM_SET("drive_" & TmpDrive_Letter & "_Space_Total", Format(DriveVar.TotalSize / 1024 / 1024, "."))
+                        FHEM_SET("drive_" & TmpDrive_Letter & "_Space_Used", Format((DriveVar.TotalSize - DriveVar.AvailableFreeSpace) / 1024 / 1024, "."))
+                        FHEM_SET("drive_" & TmpDrive_Letter & "_Space_AvailableFree", Format(DriveVar.AvailableFreeSpace / 1024 / 1024, "."))
                         FHEM_SET("drive_" & TmpDrive_Letter & "_Format", DriveVar.DriveFormat)
                         FHEM_SET("drive_" & TmpDrive_Letter & "_Type", DriveVar.DriveType.ToString)
 
@@ -2092,13 +2090,13 @@ Public Class Funktionen
 
 
                             ' Total Space
-                            If CInt(TmpDrive_LastInfo.Split(";").GetValue(2)) - CInt(Format(CDbl(DriveVar.TotalSize / 1024 / 1024), ".")) <> 0 Then
+                            If CInt(TmpDrive_LastInfo.Split(";").GetValue(2)) - CInt(Format(DriveVar.TotalSize / 1024 / 1024, ".")) <> 0 Then
                                 TmpChange = True
-                                FHEM_SET("drive_" & TmpDrive_Letter & "_Space_Total", Format(CDbl(DriveVar.TotalSize / 1024 / 1024), "."))
+                                FHEM_SET("drive_" & TmpDrive_Letter & "_Space_Total", Format(DriveVar.TotalSize / 1024 / 1024, "."))
                             End If
 
                             ' Space Used
-                            Dim used_check As Integer = CInt(TmpDrive_LastInfo.Split(";").GetValue(3)) - CInt(Format(CDbl((DriveVar.TotalSize - DriveVar.AvailableFreeSpace) / 1024 / 1024), "."))
+                            Dim used_check As Integer = CInt(TmpDrive_LastInfo.Split(";").GetValue(3)) - CInt(Format((DriveVar.TotalSize - DriveVar.AvailableFreeSpace) / 1024 / 1024, "."))
                             If used_check < 0 Then
                                 used_check = used_check * -1
                             End If
@@ -2107,11 +2105,11 @@ Public Class Funktionen
                                     ' Nothing
                                 Case Is > 10
                                     TmpChange = True
-                                    FHEM_SET("drive_" & TmpDrive_Letter & "_Space_Used", Format(CDbl((DriveVar.TotalSize - DriveVar.AvailableFreeSpace) / 1024 / 1024), "."))
+                                    FHEM_SET("drive_" & TmpDrive_Letter & "_Space_Used", Format((DriveVar.TotalSize - DriveVar.AvailableFreeSpace) / 1024 / 1024, "."))
                             End Select
 
                             ' Space available
-                            Dim available_check As Integer = CInt(TmpDrive_LastInfo.Split(";").GetValue(3)) - CInt(Format(CDbl((DriveVar.TotalSize - DriveVar.AvailableFreeSpace) / 1024 / 1024), "."))
+                            Dim available_check As Integer = CInt(TmpDrive_LastInfo.Split(";").GetValue(3)) - CInt(Format((DriveVar.TotalSize - DriveVar.AvailableFreeSpace) / 1024 / 1024, "."))
                             If available_check < 0 Then
                                 available_check = available_check * -1
                             End If
@@ -2120,7 +2118,7 @@ Public Class Funktionen
                                     ' Nothing
                                 Case Is > 10
                                     TmpChange = True
-                                    FHEM_SET("drive_" & TmpDrive_Letter & "_Space_AvailableFree", Format(CDbl(DriveVar.AvailableFreeSpace / 1024 / 1024), "."))
+                                    FHEM_SET("drive_" & TmpDrive_Letter & "_Space_AvailableFree", Format(DriveVar.AvailableFreeSpace / 1024 / 1024, "."))
                             End Select
 
                             If TmpChange Then
@@ -2722,7 +2720,7 @@ Public Class Funktionen
         Dim internalIP As Net.IPAddress() = Net.Dns.GetHostEntry(System.Windows.Forms.SystemInformation.ComputerName.ToString).AddressList
         If internalIP.Length > 0 Then
             For Tmp_Counter As Integer = 0 To internalIP.Length - 1
-                func_tmp_IP = CType(internalIP.GetValue(Tmp_Counter), System.Net.IPAddress)
+                func_tmp_IP = internalIP(Tmp_Counter)
                 If S_Server_ConnectIP = func_tmp_IP.ToString Then
                     Log_Write(Log_Const_SERVER, "client " & WinControl_Var_Computername & " connected by internal ip", True)
                     Ret = True
@@ -3556,7 +3554,6 @@ Public Class Funktionen
         inputTextBytes = Convert.FromBase64String(Text_Daten)
         Dim decryptedTextString As String = Nothing
 
-        Dim encoding2 = New System.Text.UTF8Encoding()
         tripleDesCryptoServiceProvider = New TripleDESCryptoServiceProvider()
         decrypt = tripleDesCryptoServiceProvider.CreateDecryptor(keyArray, initVecArray)
 
@@ -3570,7 +3567,7 @@ Public Class Funktionen
         memoryStream.Read(cipherTextBytes, 0, cipherTextBytes.Length)
 
         cryptoStream.Close()
-        decryptedTextString = encoding2.GetString(cipherTextBytes)
+        decryptedTextString = New UTF8Encoding().GetString(cipherTextBytes)
 
         Return decryptedTextString
     End Function
@@ -3634,8 +3631,7 @@ Public Class Funktionen
         Dim strReadingName As String = ""
 
         ' Ersetzen ungültiger Zeichen // Illegal Char
-        Dim temp As Char() = strRawValue.ToCharArray()
-        For Each c As Char In temp
+        For Each c As Char In strRawValue
             If strReadingAllowdChar.IndexOf(c.ToString.ToLower) >= 0 Then
                 strReadingName = strReadingName & c
             ElseIf Not strReadingName = "" Then
@@ -3647,9 +3643,6 @@ Public Class Funktionen
     End Function
 
     Public Shared Function WMI_Get_Value(ByVal WMI_Namespace As String, ByVal WMI_Value As String, ByVal WMI_Query As String) As String
-        Dim strWMINamespace As String = WMI_Namespace
-        Dim strWMIValue As String = WMI_Value
-        Dim strWMIQuery As String = WMI_Query
         Dim Ret As String = "no value was found"
 
         Try
@@ -3657,9 +3650,9 @@ Public Class Funktionen
             ' http://msdn.microsoft.com/library/default.asp?url=/library/en-us/wmisdk/wmi/wmi_reference.asp
 
             Dim searcher As New ManagementObjectSearcher( _
-              strWMINamespace, "SELECT " & strWMIValue & " FROM " & strWMIQuery)
+              WMI_Namespace, "SELECT " & WMI_Value & " FROM " & WMI_Query)
             For Each queryObj As ManagementObject In searcher.Get()
-                Return queryObj(strWMIValue)
+                Return queryObj(WMI_Value)
             Next
             searcher.Dispose()
         Catch err As ManagementException
