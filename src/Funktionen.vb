@@ -1070,10 +1070,10 @@ Public Class Funktionen
         Try
             Log_Write(Log_Const_TODO, "ttsmsg use " & RegistryUserReadValue(WinControl_Const_RegistryPath, "tts_language"), True)
 
-            If RegistryUserReadValue(WinControl_Const_RegistryPath, "tts_language").ToString.IndexOf("Google") = 0 Then
+            If RegistryUserReadValue(WinControl_Const_RegistryPath, "tts_language").IndexOf("Google") = 0 Then
 
                 Form1.TTS_Google(Message)
-            ElseIf RegistryUserReadValue(WinControl_Const_RegistryPath, "tts_language").ToString.IndexOf("Amazon") = 0 Then
+            ElseIf RegistryUserReadValue(WinControl_Const_RegistryPath, "tts_language").IndexOf("Amazon") = 0 Then
                 Form1.TTS_Amazon(Message)
 
             Else
@@ -2588,7 +2588,6 @@ Public Class Funktionen
     Public Shared Function FHEM_Update_Winconnect_GUI() As Boolean
         Dim Ret As Boolean = False
 
-        Dim TmpClient As New WebClient
         Dim UpdateFileNeuGUI As String = Application.StartupPath & "\NEWWinControl.exe"
         Dim UpdateFileAktuellGUI As String = Application.StartupPath & "\WinControl.exe"
         Dim UpdateFileShell_Service As String = Application.StartupPath & "\update_wincontrol_service.cmd"
@@ -2610,7 +2609,7 @@ Public Class Funktionen
         Dim UpdateDateiInhalt As String = ""
 
         UpdateDateiInhalt = UpdateDateiInhalt & ":WaitForServiceUpdate " & vbNewLine
-        UpdateDateiInhalt = UpdateDateiInhalt & "IF EXIST " & Chr(34) & Application.StartupPath & "\update_wincontrol_service.cmd" & Chr(34) & " (" & vbNewLine
+        UpdateDateiInhalt = UpdateDateiInhalt & "IF EXIST " & Chr(34) & UpdateFileShell_Service & Chr(34) & " (" & vbNewLine
         UpdateDateiInhalt = UpdateDateiInhalt & "    timeout 1" & vbNewLine
         UpdateDateiInhalt = UpdateDateiInhalt & "    goto :WaitForServiceUpdate" & vbNewLine
         UpdateDateiInhalt = UpdateDateiInhalt & ")" & vbNewLine
@@ -2717,7 +2716,7 @@ Public Class Funktionen
 
         'Interne IP checken
         Dim func_tmp_IP As Net.IPAddress
-        Dim internalIP As Net.IPAddress() = Net.Dns.GetHostEntry(System.Windows.Forms.SystemInformation.ComputerName.ToString).AddressList
+        Dim internalIP As Net.IPAddress() = Net.Dns.GetHostEntry(System.Windows.Forms.SystemInformation.ComputerName).AddressList
         If internalIP.Length > 0 Then
             For Tmp_Counter As Integer = 0 To internalIP.Length - 1
                 func_tmp_IP = internalIP(Tmp_Counter)

@@ -68,7 +68,7 @@ Public Class WMIQuery
             End If
             For Each systemProperty As ManagementObject In systemPropertiesCollection
                 ' "root" and "CIMV2" give "root\CIMV2". The root itself is never added.
-                Dim sNamespace As String = root & Convert.ToString("\") & systemProperty("Name").ToString()
+                Dim sNamespace As String = root & "\" & systemProperty("Name").ToString()
                 namespaceList.Add(sNamespace)
                 ' A ManagementException is caught inside each recursive call, so a namespace that
                 ' fails adds what it found so far and its siblings still get listed.
@@ -103,8 +103,6 @@ Public Class WMIQuery
 
         'Create a searcher object for the requested Namespace.
         Dim searcher As New ManagementObjectSearcher(New ManagementScope(wmiNamespaceName), New WqlObjectQuery("SELECT * FROM meta_class"))
-
-        Dim classesNonGeneric As New List(Of String)()
 
         'Query the namespace for all of the classes that it defines.
         Try
