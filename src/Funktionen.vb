@@ -773,15 +773,15 @@ Public Class Funktionen
         Next
 
         Try
-            For Each TmpServicesName As String In PreparsedCommand.Split(";")
-                If TmpServicesName <> "" Then
-                    If Right(TmpServicesName, 4).ToLower = ".exe" Then
-                        TmpServicesName = TmpServicesName.Substring(0, TmpServicesName.Length - 4)
+            For Each TmpProcessName As String In PreparsedCommand.Split(";")
+                If TmpProcessName <> "" Then
+                    If Right(TmpProcessName, 4).ToLower = ".exe" Then
+                        TmpProcessName = TmpProcessName.Substring(0, TmpProcessName.Length - 4)
                     End If
                     If FHEM_DevicenameChange Then
-                        Registry_Write_Value_User_GUI(WinControl_Const_RegistryPath, "Process_" & TmpServicesName, "")
+                        Registry_Write_Value_User_GUI(WinControl_Const_RegistryPath, "Process_" & TmpProcessName, "")
                     Else
-                        Registry_Write_Value_User(WinControl_Const_RegistryPath, "Process_" & TmpServicesName, "")
+                        Registry_Write_Value_User(WinControl_Const_RegistryPath, "Process_" & TmpProcessName, "")
                     End If
                 End If
             Next
@@ -1767,7 +1767,7 @@ Public Class Funktionen
             Exit Sub
         End If
 
-        Dim Ermitteln As String = ""
+        Dim ReadingName As String = ""
         Dim Value As String = ""
 
         If Clean_Performance Then
@@ -1781,14 +1781,14 @@ Public Class Funktionen
                     If UCase(Left(valueName, 12)) = "PERFORMANCE_" Then
                         TmpFoundReading = True
 
-                        For Each ProcName As String In Registry_String.Split("|")
-                            If ProcName.IndexOf(";") > 0 Then
-                                Ermitteln = ProcName.Split(";").GetValue(0).Replace(" ", "_")
+                        For Each CounterEntry As String In Registry_String.Split("|")
+                            If CounterEntry.IndexOf(";") > 0 Then
+                                ReadingName = CounterEntry.Split(";").GetValue(0).Replace(" ", "_")
                             Else
-                                Ermitteln = "999unbekannt999"
+                                ReadingName = "999unbekannt999"
                             End If
 
-                            If UCase("performance_" & Ermitteln) = UCase(valueName) Then
+                            If UCase("performance_" & ReadingName) = UCase(valueName) Then
                                 TmpFoundReading = False
                             End If
                         Next
@@ -1815,23 +1815,23 @@ Public Class Funktionen
 
         Dim perfCounter As New PerformanceCounter
 
-        For Each ProcName As String In Registry_String.Split("|")
+        For Each CounterEntry As String In Registry_String.Split("|")
 
-            If ProcName.IndexOf(";") > 0 Then
-                Ermitteln = ProcName.Split(";").GetValue(0).Replace(" ", "_")
+            If CounterEntry.IndexOf(";") > 0 Then
+                ReadingName = CounterEntry.Split(";").GetValue(0).Replace(" ", "_")
             Else
-                Ermitteln = "999unbekannt999"
+                ReadingName = "999unbekannt999"
             End If
 
             If Clean_Performance Then
-                Registry_Write_Value_User(WinControl_Const_RegistryPath, "Performance_" & Ermitteln, "")
+                Registry_Write_Value_User(WinControl_Const_RegistryPath, "Performance_" & ReadingName, "")
             End If
 
             Try
                 With perfCounter
-                    .CategoryName = ProcName.Split(";").GetValue(1)
-                    .CounterName = ProcName.Split(";").GetValue(2)
-                    .InstanceName = ProcName.Split(";").GetValue(3)
+                    .CategoryName = CounterEntry.Split(";").GetValue(1)
+                    .CounterName = CounterEntry.Split(";").GetValue(2)
+                    .InstanceName = CounterEntry.Split(";").GetValue(3)
                 End With
 
                 Value = perfCounter.NextValue()
@@ -1842,9 +1842,9 @@ Public Class Funktionen
             End Try
 
 
-            If Value <> RegistryUserReadValue(WinControl_Const_RegistryPath, "Performance_" & Ermitteln) Then
-                Registry_Write_Value_User(WinControl_Const_RegistryPath, "Performance_" & Ermitteln, Value)
-                FHEM_SET("performance_" & Ermitteln, Value, "")
+            If Value <> RegistryUserReadValue(WinControl_Const_RegistryPath, "Performance_" & ReadingName) Then
+                Registry_Write_Value_User(WinControl_Const_RegistryPath, "Performance_" & ReadingName, Value)
+                FHEM_SET("performance_" & ReadingName, Value, "")
             End If
         Next
 
@@ -1919,16 +1919,16 @@ Public Class Funktionen
 
 
         If printing_detect = True Then
-            Dim colProcesses As Object = GetObject("winmgmts://localhost").InstancesOf("win32_Printer")
-            Dim objProcess
-            For Each objProcess In colProcesses
-                Select Case objProcess.PrinterStatus
+            Dim colPrinters As Object = GetObject("winmgmts://localhost").InstancesOf("win32_Printer")
+            Dim objPrinter
+            For Each objPrinter In colPrinters
+                Select Case objPrinter.PrinterStatus
                     Case 3, 5
                         printing_detect = True
                         If TmpValue = "" Then
-                            TmpValue = objProcess.Name
+                            TmpValue = objPrinter.Name
                         Else
-                            TmpValue = TmpValue & ";" & objProcess.Name
+                            TmpValue = TmpValue & ";" & objPrinter.Name
                         End If
                     Case Else
                 End Select
